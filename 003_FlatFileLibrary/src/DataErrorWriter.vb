@@ -1,0 +1,42 @@
+Imports FlatFileLibrary.DataSources
+
+''' <summary>
+''' Base for error report writers; holds the process being reported.
+''' </summary>
+Public MustInherit Class DataErrorWriter
+    Implements IDataErrorWriter
+
+
+    Public MustOverride Sub Close() Implements IDataErrorWriter.Close
+    Public MustOverride Sub Write(ByVal dataError As FlatFileLibrary.DataSources.DataError) Implements IDataErrorWriter.Write
+
+    Protected Sub New(ByVal schema As FlatFileLibrary.IProcess)
+        Me.Process = schema
+    End Sub
+
+    Private _Process As IProcess
+    Protected Property Process() As IProcess
+        Get
+            Return Me._Process
+        End Get
+        Set(ByVal value As FlatFileLibrary.IProcess)
+            Me._Process = value
+        End Set
+    End Property
+
+    Public Shared Function Create(ByVal fileName As String, ByVal schema As FlatFileSchema) As IDataErrorWriter
+        ' Chosen by the last four characters, ignoring case. "report.html" and "report.htm" give
+        ' HTML, and any other name gives text.
+        Dim extension As String = Right(fileName, 4).ToUpper
+        If extension = "HTML" OrElse extension = ".HTM" Then
+            Return New HtmlDataErrorWriter(fileName, schema)
+        Else
+            Return New TextDataErrorWriter(fileName, schema)
+        End If
+    End Function
+
+    Public Sub WriteAll() Implements IDataErrorWriter.WriteAll
+
+    End Sub
+
+End Class

@@ -1,0 +1,38 @@
+Imports System.Xml.XPath
+Imports FlatFileLibrary.DataSources
+
+Public Class OrChecksCollection
+    Inherits ChecksCollection
+
+    Public Sub New(ByVal parent As IDataRule)
+        ' Starts with its own fresh list.
+        MyBase.New(New List(Of IDataRule), parent)
+    End Sub
+
+
+    Public Sub New(ByVal checks As System.Collections.Generic.IList(Of Global.FlatFileLibrary.IDataRule), ByVal parent As Global.FlatFileLibrary.IDataRule)
+        MyBase.New(checks, parent)
+    End Sub
+
+    ''' <summary>
+    ''' True on the first passing child. An empty collection gives False.
+    ''' </summary>
+    Public Overrides Function Evaluate(ByVal row As Integer) As Boolean
+        For Each i As IDataRule In Me
+            If i.Evaluate(row) Then Return True
+        Next
+        Return False
+    End Function
+
+    Public Overrides ReadOnly Property Type() As DataRuleType
+        Get
+            Return DataRuleType.OrContainer
+        End Get
+    End Property
+
+    Public Overrides ReadOnly Property RuleName() As String
+        Get
+            Return "Or"
+        End Get
+    End Property
+End Class
