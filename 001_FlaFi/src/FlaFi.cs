@@ -125,7 +125,7 @@ namespace FlaFi
                 try
                 {
                     // parse XML schema
-                    files = new FlatFileSchema(schema_path);
+                    files = new FlatFileSchema(System.IO.Path.GetFullPath(schema_path));
 
                     // setting variables from command line
                     for (int index = 0; index <= Information.UBound(CmdArgs); index++)

@@ -49,7 +49,7 @@ Public Class CardinalityQueryChecker
         If definition Is Nothing Then Throw New ArgumentException("Definition is not provided for CardinalityQueryChecker AppendAttributes function.", "definition")
         ' SecondValue holds the expected count, so it is written back as RowCount.
         definition.CreateAttribute("", "RowCount", "", _cond.SecondValue)
-        definition.CreateAttribute("", "Condition", "", ConditionTypeParser.GetOperatorType(_cond.OperatorEnum))
+        definition.CreateAttribute("", "Condition", "", ConditionTypeParser.GetOperatorType(_cond.ConditionOperator))
     End Sub
 
     Overrides Property Cardinality() As CardinalityType
@@ -93,10 +93,10 @@ Public Class CardinalityQueryChecker
 
     Property Condition() As EnumOperator
         Get
-            Return _cond.OperatorEnum
+            Return _cond.ConditionOperator
         End Get
         Set(ByVal Value As EnumOperator)
-            _cond.OperatorEnum = Value
+            _cond.ConditionOperator = Value
         End Set
     End Property
 

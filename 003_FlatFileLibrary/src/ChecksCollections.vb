@@ -65,6 +65,16 @@ Public MustInherit Class ChecksCollection
     End Sub
 
     Private _checks As IList(Of IDataRule)
+
+    ''' <summary>
+    ''' Word that joins the children's messages: OR in an Or collection, AND otherwise.
+    ''' </summary>
+    Private ReadOnly Property _oper_txt() As String
+        Get
+            If Type = DataRuleType.OrContainer Then Return "OR"
+            Return "AND"
+        End Get
+    End Property
     Public ReadOnly Property Checks() As System.Collections.Generic.ICollection(Of IDataRule)
         Get
             Return _checks

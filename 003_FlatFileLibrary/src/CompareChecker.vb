@@ -96,4 +96,10 @@ Partial Public MustInherit Class CompareChecker
         End Set
     End Property
 
+    Private _operator As EnumOperator = EnumOperator.IsNotSet
+    Private _operator_str As String
+    Private _value As String
+    Private _formulas2 As FormulaCollection
+    Private _cond As Condition
+
 End Class

@@ -11,13 +11,13 @@ Public Class ConditionCreator
 		Dim c As Condition
 
 		' The benchmark text and the operator together decide which condition class is built.
-		Select Case Condition.GetValueType(benchmark, condition)
+		Select Case FlatFileLibrary.Condition.GetValueType(benchmark, condition)
 			Case EnumBenchmarkType.None
 				c = New StringCondition(benchmark, condition)
 			Case EnumBenchmarkType.DateType, EnumBenchmarkType.DateArray
 				' The date format passed in is the one whose pattern matched the benchmark
 				' text.
-				c = New DateCondition(benchmark, ConditionDateFormat.DateFormats(Condition.IsDateFormat(benchmark)), condition)
+				c = New DateCondition(benchmark, ConditionDateFormat.DateFormats(FlatFileLibrary.Condition.IsDateFormat(benchmark)), condition)
 			Case EnumBenchmarkType.Numeric
 				c = New NumericCondition(CType(benchmark, Decimal))
 			Case EnumBenchmarkType.NumericArray

@@ -9,6 +9,8 @@ Public MustInherit Class DataErrorWriter
 
     Public MustOverride Sub Close() Implements IDataErrorWriter.Close
     Public MustOverride Sub Write(ByVal dataError As FlatFileLibrary.DataSources.DataError) Implements IDataErrorWriter.Write
+    ''' <summary>Opens the report; Write calls it before the first error.</summary>
+    Protected MustOverride Sub Initiate()
 
     Protected Sub New(ByVal schema As FlatFileLibrary.IProcess)
         Me.Process = schema

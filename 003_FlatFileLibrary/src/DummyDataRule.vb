@@ -113,7 +113,7 @@ Public Class DummyDataRule
         End Get
     End Property
 
-    Public Property Where() As AndChecksCollection
+    Public Property Where() As AndChecksCollection Implements IDataRule.Where
         Get
             Return Nothing
         End Get

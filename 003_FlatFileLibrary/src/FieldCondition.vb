@@ -14,6 +14,7 @@ Partial Public MustInherit Class FieldCondition
     ''' </summary>
     Private _size As Integer = -1
     Private _Template As TemplateField
+    Private _owner As QueryChecker
 
     Friend MustOverride Function GetNode() As XmlNode
 

@@ -228,24 +228,24 @@ Public Class FieldsCompareChecker
         ' Columns on the rule's own source are read at the same row. Other sources go through
         ' a link that is found on first use and cached.
         If _my_column.Column.DataSource.SameAliasWith(Me.Column.DataSource) Then
-            Condition.FirstValue = _my_column.Item(row)
+            Condition.FirstValue = _my_column.Cell(row)
         Else
             If _my_link Is Nothing Then
                 ' SetLink throws DataLinkNotExistsException when the sources are not linked.
                 SetLink(Parent, _my_column.Column, _my_link)
             End If
             rowNumber = _my_link.LookupRow(row)
-            Condition.FirstValue = _my_column.Item(rowNumber)
+            Condition.FirstValue = _my_column.Cell(rowNumber)
         End If
         If _ref_column.Column.DataSource.SameAliasWith(Me.Column.DataSource) Then
-            Condition.SecondValue = _ref_column.Item(row)
+            Condition.SecondValue = _ref_column.Cell(row)
         Else
             If _ref_link Is Nothing Then
                 SetLink(Parent, _ref_column.Column, _ref_link)
             End If
             rowNumber = _ref_link.LookupRow(row)
             If rowNumber >= 0 Then
-                Condition.SecondValue = _ref_column.Item(rowNumber)
+                Condition.SecondValue = _ref_column.Cell(rowNumber)
             Else
                 ' No matching row in the referenced source leaves the second operand Nothing,
                 ' so the outcome depends on how the condition handles a missing value.

@@ -486,18 +486,18 @@ Public Class FlatFileSchema
         ' GetAttribute returns an empty string when Path is absent, and HasPath treats that as
         ' no path.
         _path = nav.GetAttribute("Path", "")
-        If Not fileSetNode.Attributes.Item("Name") Is Nothing Then
-            _schema_name = CStr(fileSetNode.Attributes.Item("Name").Value)
+        If Not fileSetNode.Attributes.ItemOf("Name") Is Nothing Then
+            _schema_name = CStr(fileSetNode.Attributes.ItemOf("Name").Value)
         End If
-        If Not fileSetNode.Attributes.Item("ErrorLog") Is Nothing Then
-            _error_log_path = CStr(fileSetNode.Attributes.Item("ErrorLog").Value)
+        If Not fileSetNode.Attributes.ItemOf("ErrorLog") Is Nothing Then
+            _error_log_path = CStr(fileSetNode.Attributes.ItemOf("ErrorLog").Value)
         Else
             ' Missing log attributes fall back to fixed relative names, which are resolved
             ' later against Path.
             _error_log_path = "data-errors.htm"
         End If
-        If Not fileSetNode.Attributes.Item("ExecutionLog") Is Nothing Then
-            _execution_log_path = CStr(fileSetNode.Attributes.Item("ExecutionLog").Value)
+        If Not fileSetNode.Attributes.ItemOf("ExecutionLog") Is Nothing Then
+            _execution_log_path = CStr(fileSetNode.Attributes.ItemOf("ExecutionLog").Value)
         Else
             _execution_log_path = "execution-errors.htm"
         End If

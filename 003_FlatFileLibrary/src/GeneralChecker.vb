@@ -397,7 +397,7 @@ Partial Public MustInherit Class GeneralChecker
         End Set
     End Property
 
-    Property Where() As AndChecksCollection
+    Property Where() As AndChecksCollection Implements IDataRule.Where
         Get
             Return _where
         End Get
@@ -461,10 +461,10 @@ Partial Public MustInherit Class GeneralChecker
             Dim ds As DataSources.DataSource = Column.DataSource
             ' Looks the name up among the data source items first and falls back to its columns;
             ' both read at CurrentRow.
-            If ds.Item(name) Is Nothing Then
-                Return ds.Column(name).Item(CurrentRow)
+            If ds.Expression(name) Is Nothing Then
+                Return ds.Column(name).Cell(CurrentRow)
             End If
-            Return ds.Item(name).Cell(CurrentRow)
+            Return ds.Expression(name).Cell(CurrentRow)
         End Get
     End Property
     ''' <summary>
@@ -476,9 +476,16 @@ Partial Public MustInherit Class GeneralChecker
     ReadOnly Property Current() As String
         Get
             ' Reads at the data source's CurrentRow, which Evaluate sets for each row.
-            Return Column.Item(Column.DataSource.CurrentRow)
+            Return Column.Cell(Column.DataSource.CurrentRow)
         End Get
     End Property
+
+    Friend MustOverride Sub Initiate() Implements IDataRule.Initiate
+    Public MustOverride ReadOnly Property Type() As DataRuleType Implements IDataRule.Type
+    Public MustOverride Function Evaluate(ByVal row As Integer) As Boolean Implements IDataRule.Evaluate
+    Public MustOverride ReadOnly Property DataRuleMessage() As String Implements IDataRule.DataRuleMessage
+    Public MustOverride ReadOnly Property RuleName() As String Implements IDataRule.RuleName
+    Friend MustOverride Function GetNode() As XmlNode Implements IHasXmlNode.GetNode
 
     Private _column As DataSources.DataColumn
     Private _parent As IDataRule 'Checks the data of data sources

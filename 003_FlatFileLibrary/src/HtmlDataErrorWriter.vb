@@ -41,7 +41,7 @@ Public Class HtmlDataErrorWriter
         _html.WriteLine("<div id=""schema"" title=""schema"">Schema Path - " & Process.Name & "</div>")
         _html.WriteLine("<div id=""errors"">")
         _html.WriteLine("<table id=""errors"">")
-        _html.WriteTableHeader("Row", "Value", "Column Full Name", "Action", "Data Rule Message")
+        _html.WriteTableHeader(New String() {"Row", "Value", "Column Full Name", "Action", "Data Rule Message"})
     End Sub
 
     Public Overrides Sub Write(ByVal dataError As DataError)

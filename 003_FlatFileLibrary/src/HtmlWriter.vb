@@ -30,7 +30,7 @@ Public Class HtmlWriter
         Dim [class] As String
         [class] = clr1 & (line Mod 2 + 1).ToString
         _sw.WriteLine("<tr class=""" & [class] & """>")
-        For Each val In values
+        For Each val As String In values
             WriteCell(val)
         Next
         _sw.WriteLine("</tr>")
@@ -113,7 +113,7 @@ Public Class HtmlWriter
 
     Public Sub WriteTableHeader(values As String())
         _sw.WriteLine("<tr class=""hdr"">")
-        For Each val In values
+        For Each val As String In values
             _sw.WriteLine("<th>" & val & "</th>")
         Next
         _sw.WriteLine("</tr>")

@@ -28,6 +28,10 @@ Public Interface IDataRule
     ReadOnly Property DataRuleMessage() As String
 
     ReadOnly Property HasWhere() As Boolean
+    ''' <summary>
+    ''' Condition that limits the rows the rule checks; Nothing checks every row.
+    ''' </summary>
+    Property Where() As AndChecksCollection
     ReadOnly Property RuleName() As String
     Sub Remove()
     Event Evaluated As EventHandler(Of EvaluatedEventArgs)

@@ -6,6 +6,10 @@ Imports FlatFileLibrary.DataSources
 Public Interface IRowAction
     Sub Initiate()
     Property Check() As IDataRule
+    ''' <summary>
+    ''' Column the action is bound to: the check's column unless another is set.
+    ''' </summary>
+    Property Column() As DataColumn
     Function Type() As EnumActionType
     ReadOnly Property TargetText() As String
     Sub Reset()

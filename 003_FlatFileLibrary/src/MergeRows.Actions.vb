@@ -486,6 +486,7 @@ Partial Public Class MergeRows
 #Region " Properties "
 
     Private _processors As List(Of MergeProcessor)
+    Private _unique_check As UniqueChecker
 
     Public ReadOnly Property MergeProcessors() As IEnumerable(Of MergeProcessor)
         Get

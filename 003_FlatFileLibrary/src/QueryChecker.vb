@@ -21,7 +21,7 @@ Public MustInherit Class QueryChecker
         Me.New(connection, parent, column)
         ' The template query is found by template name, then by query name, in the schema of the
         ' column's table.
-        _query_template = column.Table.Schema.Templates.Item(templateName).Item(queryName)
+        _query_template = column.Table.Schema.Templates.Template(templateName).RuleTemplate(queryName)
     End Sub
     Protected Sub New(ByVal connection As Connection, ByVal parent As IDataRule, ByVal column As DataSources.DataColumn)
         MyBase.New(column, parent)
@@ -41,7 +41,7 @@ Public MustInherit Class QueryChecker
         Dim connectionName As String = CType(xPath.GetAttribute("Connection", ""), String)
         ' The connection is looked up by name in the data source's schema. This needs Column,
         ' which MyBase.New has already set.
-        _connection = Me.Column.DataSource.Schema.Connections.Item(connectionName)
+        _connection = Me.Column.DataSource.Schema.Connections.Connection(connectionName)
 
         Dim templateName As String
         'check for Template
@@ -71,7 +71,7 @@ Public MustInherit Class QueryChecker
             Dim queryName As String = xPath.Name
 
 
-            _query_template = parent.Column.DataSource.Schema.Templates.Item(templateName).Item(queryName)
+            _query_template = parent.Column.DataSource.Schema.Templates.Template(templateName).RuleTemplate(queryName)
             _table = _query_template.Table
 
 
@@ -175,7 +175,7 @@ Public MustInherit Class QueryChecker
         Trace.WriteLineIf(GlobalErr.DefaultSwitch.TraceInfo, q, "Command Sql")
         _cmd.CommandText = q
         _cmd.CommandType = CommandType.Text
-        _cmd.Connection = Connection.Connection
+        _cmd.Connection = Connection.InnerConnection
     End Sub
 
     Public Overloads Overrides Sub RunChecks(ByVal wait As System.Threading.AutoResetEvent)
@@ -186,7 +186,7 @@ Public MustInherit Class QueryChecker
 
     Public Overrides Function Evaluate(ByVal row As Integer) As Boolean
         ' A blank value never reaches the query; it passes only when the column allows blanks.
-        If String.IsNullOrEmpty(Column.Value(row)) Then
+        If String.IsNullOrEmpty(Column.Cell(row)) Then
             If Column.AllowBlankValues = True Then
                 Return True
             Else
@@ -321,6 +321,14 @@ Public MustInherit Class QueryChecker
         End Get
     End Property
 
+
+    ''' <summary>Writes the attributes that tell the kind of query rule (Exists, or RowCount and Condition).</summary>
+    Protected MustOverride Sub AppendAttributes(ByVal definition As System.Xml.XPath.XPathNavigator)
+    Public MustOverride Property Cardinality() As CardinalityType
+    ''' <summary>Runs the command for the current parameter values; True when the row passes.</summary>
+    Protected MustOverride ReadOnly Property CommandResult() As Boolean
+    ''' <summary>The SQL text before " FROM table".</summary>
+    Public MustOverride ReadOnly Property SelectClause() As String
 
     Private _query_template As TemplateQuery
 

@@ -4,6 +4,7 @@ Imports System.Xml.XPath
 
 Partial Public Class QueryParameter
     Private _name As String
+    Private _owner As QueryChecker
 
     Protected Sub New(ByVal owner As QueryChecker)
         _owner = owner

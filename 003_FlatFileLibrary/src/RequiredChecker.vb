@@ -42,7 +42,7 @@ Public Class RequiredChecker
     End Property
 
     Public Overrides Function Evaluate(ByVal row As Integer) As Boolean
-        Return Not String.IsNullOrEmpty(Column.Value(row))
+        Return Not String.IsNullOrEmpty(Column.Cell(row))
     End Function
 
     Public Overrides ReadOnly Property RuleName() As String

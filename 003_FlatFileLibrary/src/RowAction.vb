@@ -32,7 +32,7 @@ Public MustInherit Class RowAction
     Public MustOverride ReadOnly Property TargetText() As String Implements IRowAction.TargetText
 #End Region
 
-    Friend Overridable Property Column() As DataSources.DataColumn
+    Friend Overridable Property Column() As DataSources.DataColumn Implements IRowAction.Column
         Get
             Return Me._column
         End Get

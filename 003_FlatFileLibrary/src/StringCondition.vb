@@ -63,7 +63,7 @@ Public Class StringCondition
 
         End If
 
-        Me.condition_type = condition
+        Me.ConditionOperator = condition
 
     End Sub
 

@@ -212,7 +212,7 @@ Public Class UniqueChecker
     Public Overrides Function Evaluate(ByVal row As Integer) As Boolean
         If DeletedRow(row) Then Return True
         Dim masterRow As Integer
-        Dim value As String = IndexColumn.Value(row)
+        Dim value As String = IndexColumn.Cell(row)
         ' Must use the same key as BuildIndex. A Hashtable cannot take Nothing as a key, and all
         ' blank values fall into one group, so blanks count as duplicates of each other.
         If String.IsNullOrEmpty(value) Then value = "^EMPTY$"
@@ -233,7 +233,7 @@ Public Class UniqueChecker
     End Function
 
     Protected Overridable Function DuplicateRows(ByVal firstRow As Integer, ByVal secondRow As Integer) As Boolean
-        If Column.Value(firstRow) = Column.Value(secondRow) Then
+        If Column.Cell(firstRow) = Column.Cell(secondRow) Then
             Return True
         End If
         Return False
@@ -268,7 +268,7 @@ Public Class UniqueChecker
         Dim Value As String
         Dim rs As RecordsCollection
         For row As Integer = 0 To IndexColumn.DataSource.RowsCount - 1
-            Value = IndexColumn.Value(row)
+            Value = IndexColumn.Cell(row)
             If String.IsNullOrEmpty(Value) Then Value = "^EMPTY$"
             If Not _hash_index.ContainsKey(Value) Then
                 rs = New RecordsCollection(row)

@@ -172,6 +172,13 @@ Public Class ValueCompareChecker : Inherits CompareChecker
     ''' The rule is evaluated on the same file when no evaluation path was chosen during
     ''' construction.
     ''' </summary>
+    ''' <summary>
+    ''' Row evaluator in use: EvaluateSameFile or EvaluateOtherFile.
+    ''' </summary>
+    Private EvaluateRow As Func(Of Integer, Boolean)
+    Private _link As DataLink
+    Private _my_column_index As Integer = -1
+
     Public Overrides Function Evaluate(ByVal row As Integer) As Boolean
         If EvaluateRow Is Nothing Then
             EvaluateRow = AddressOf EvaluateSameFile
@@ -185,7 +192,7 @@ Public Class ValueCompareChecker : Inherits CompareChecker
             ' caught first to be rethrown. Any other ArgumentException makes the row fail
             ' instead of stopping the run.
             Try
-                Condition.FirstValue = _val_func(MyColumn.Item(row))
+                Condition.FirstValue = _val_func(MyColumn.Cell(row))
                 Return Condition.Result
             Catch ex As System.ArgumentOutOfRangeException
                 Trace.WriteLineIf(GlobalErr.DefaultSwitch.TraceError, "Column or row index is out of range.", "Error")

@@ -194,6 +194,13 @@ Public Class DataColumn
 #End Region
 
     ''' <summary>
+    ''' Adds a data rule to the column's checks.
+    ''' </summary>
+    Public Sub AddRule(ByVal rule As IDataRule)
+        Checks.Add(rule)
+    End Sub
+
+    ''' <summary>
     ''' Removes old data rule and creates a new one after it
     ''' </summary>
     ''' <param name="rule">OLd rule</param>

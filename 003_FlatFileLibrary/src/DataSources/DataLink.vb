@@ -25,6 +25,8 @@ Namespace DataSources
         Private CompareKeys As CompareKeysFunc
         Private _action As IRowAction
         Private _enforce As Boolean
+        Private _where As AndChecksCollection
+        Private _extChecks As AndChecksCollection
         ''' <summary>
         ''' Holds one entry per foreign row that has a non-empty value. Element 0 is the data row
         ''' and element 1, when present, is the first matching lookup row. Rows with empty values
@@ -589,7 +591,7 @@ Namespace DataSources
             End Get
         End Property
 
-        Public Property Where() As AndChecksCollection
+        Public Property Where() As AndChecksCollection Implements IDataRule.Where
             Get
                 Return _where
             End Get

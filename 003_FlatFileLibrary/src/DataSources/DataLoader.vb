@@ -48,6 +48,17 @@ Namespace DataSources
 #Region " IDisposable Support "
         Private disposedValue As Boolean ' To detect redundant calls
 
+        ''' <summary>
+        ''' Detaches the source's Loading and Loaded handlers that the constructor added.
+        ''' </summary>
+        Protected Overridable Sub Dispose(ByVal disposing As Boolean)
+            If Not Me.disposedValue AndAlso disposing Then
+                RemoveHandler Me.Loading, AddressOf Source.OnLoading
+                RemoveHandler Me.Loaded, AddressOf Source.OnLoaded
+            End If
+            Me.disposedValue = True
+        End Sub
+
         ' This code added by Visual Basic to correctly implement the disposable pattern.
         Public Sub Dispose() Implements IDisposable.Dispose
             ' Do not change this code.  Put cleanup code in Dispose(ByVal disposing As Boolean) above.

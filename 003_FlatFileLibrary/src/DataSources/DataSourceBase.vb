@@ -581,6 +581,17 @@ Public MustInherit Class DataSource
         _columns_load.Add(item)
     End Sub
 
+    ''' <summary>
+    ''' Adds a column to the source columns. A name already there, ignoring case, is refused with
+    ''' ColumnExistsException.
+    ''' </summary>
+    Public Sub AddColumn(ByVal column As TableColumn)
+        If ColumnExists(column.Name) Then
+            Throw New ColumnExistsException("Column " & column.Name & " already exists in " & AliasName & ".", Me, column)
+        End If
+        SourceColumns.Add(column)
+    End Sub
+
     Public Sub AddExpression(ByVal item As ExpressionColumn)
         If _expressions Is Nothing Then
             _expressions = New List(Of ExpressionColumn)

@@ -221,7 +221,7 @@ Namespace DataSources
             Next
 
             _command.CommandText = _insert_statement
-            _command.Connection = _connection.OleDbConnection
+            _command.Connection = _connection.InnerConnection
             _connection.Open()
 
         End Sub

@@ -32,7 +32,7 @@ Namespace DataSources
             ' must already carry them in the schema.
             Dim _sqlLine As String = BuildSelectStatement()
             rowNr = 0
-            command = New OleDbCommand(_sqlLine, Me.OleDbSource.Connection.OleDbSource)
+            command = New OleDbCommand(_sqlLine, Me.OleDbSource.Connection.InnerConnection)
             _reader = command.ExecuteReader()
 
             While _reader.Read()
@@ -79,7 +79,7 @@ Namespace DataSources
             builderedLine += "SELECT "
 
             Dim firstLine As Boolean = True
-            Dim provider As String = Me.OleDbSource.Connection.OleDbSource.Provider
+            Dim provider As String = Me.OleDbSource.Connection.InnerConnection.Provider
 
             For Each column As DataColumn In Me.OleDbSource.ColumnsToLoad
                 If firstLine Then

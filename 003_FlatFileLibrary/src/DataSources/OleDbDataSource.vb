@@ -107,6 +107,13 @@ Namespace DataSources
         Public Overrides Sub ApplyCorrections()
         End Sub
 
+        ''' <summary>
+        ''' Row actions get the line back unchanged, as corrections never reach the table.
+        ''' </summary>
+        Friend Overrides Function ReplaceLine(ByVal line As String, ByVal row As Integer) As String
+            Return line
+        End Function
+
         Public Overrides Sub SaveValid()
             If Me.ValidSaver Is Nothing Then
                 Throw New NullReferenceException("Valid saver must not be Nothing.")

@@ -107,6 +107,10 @@ Public Class TableColumn
     End Property
 
     Dim _table As Table
+    ''' <summary>
+    ''' The column's rules, held here for DataColumn.Checks.
+    ''' </summary>
+    Protected _checks As AndChecksCollection
     Public Property Table() As Table
         Get
             Return _table

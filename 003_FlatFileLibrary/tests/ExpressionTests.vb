@@ -1,0 +1,35 @@
+Imports Xunit
+
+Public Class ExpressionTests
+
+    Private Const Orders As String = "Id,Price,Qty" & vbLf & "1,10,2" & vbLf & "2,60,1" & vbLf & "3,30,5" & vbLf
+
+    <Fact>
+    Public Sub ErrorLogPathIsEvaluated()
+        Dim run As New SchemaRun("schema.xml", SchemaRun.Xml(
+            "<File Alias=""Orders"" Name=""orders.csv"" HasHeader=""True"" Delimiter="",""><Columns>" &
+            "<Column Name=""Qty""><Value Column=""Qty"" Condition=""&lt;"" Value=""5""/></Column></Columns></File>",
+            "ErrorLog=""log-[Format(Now,'yyyy')].txt"" ExecutionLog=""execution.txt"""), "orders.csv", Orders)
+        run.Run()
+        Assert.Contains("Orders.Qty = 5", run.Text("log-" & Now.Year & ".txt"))
+    End Sub
+
+    <Fact>
+    Public Sub ValueRuleReadsAConstant()
+        Dim run As New SchemaRun("schema.xml", SchemaRun.Xml(
+            "<File Alias=""Orders"" Name=""orders.csv"" HasHeader=""True"" Delimiter="",""><Columns>" &
+            "<Column Name=""Price""><Value Column=""Price"" Condition=""&lt;="" Value=""[Constant(&quot;MaxPrice&quot;)]""/></Column></Columns></File>" &
+            "<Constants><Constant Name=""MaxPrice"" Value=""50""/></Constants>"), "orders.csv", Orders)
+        Assert.Equal({"Orders.Price=60"}, run.Run().Errors)
+    End Sub
+
+    <Fact>
+    Public Sub ExpressionRuleReadsFields()
+        Dim run As New SchemaRun("schema.xml", SchemaRun.Xml(
+            "<File Alias=""Orders"" Name=""orders.csv"" HasHeader=""True"" Delimiter="",""><Columns>" &
+            "<Column Name=""Price""/><Column Name=""Qty""><Expression VB=""CDbl(Field(&quot;Price&quot;)) * CInt(Field(&quot;Qty&quot;))"" Condition=""&lt;"" Value=""100"" Type=""Number""/></Column>" &
+            "</Columns></File>"), "orders.csv", Orders)
+        Assert.Equal({"Orders.Qty=5"}, run.Run().Errors)
+    End Sub
+
+End Class
