@@ -31,7 +31,7 @@ Public Class DuplicatesReport : Inherits CopyRow
             System.IO.File.Delete(CurrentPath)
             OutputInitiated = True
             If file.HasHeader Then
-                WriteToExtra(DataSources.DelimitedFile.JoinText(file.SplitLine(file.HeaderLine), ",", """") & ", DupeID")
+                MyBase.WriteToExtra(DataSources.DelimitedFile.JoinText(file.SplitLine(file.HeaderLine), ",", """") & ", DupeID", 0)
             End If
         End If
     End Sub

@@ -1,0 +1,82 @@
+Imports System.IO
+Imports Xunit
+
+Public Class ActionAndLogTests
+
+    <Fact>
+    Public Sub RowActionsAndSaveToWriteTheirFiles()
+        Dim run As New SchemaRun("schema.xml", SchemaRun.Xml(
+            "<File Alias=""O"" Name=""o.csv"" HasHeader=""True"" Delimiter="","" SaveTo=""valid.csv""><Columns>" &
+            "<Column Name=""Id""><Unique><Action><DupesReport Path=""dupes.csv""/></Action></Unique></Column>" &
+            "<Column Name=""Qty""><Value Column=""Qty"" Condition=""&gt;"" Value=""0""><Action><Delete/></Action></Value></Column>" &
+            "<Column Name=""Price""><Value Column=""Price"" Condition=""&lt;"" Value=""100""><Action><Copy Path=""copied.csv""/></Action></Value></Column>" &
+            "<Column Name=""Color""><Value Column=""Color"" Condition=""IN"" Value=""red,blue""><Action><Replace Value=""red""/></Action></Value></Column>" &
+            "<Column Name=""Low""><Value Column=""Low"" Condition=""&lt;"" Value=""5""><Action><Move Path=""moved.csv""/></Action></Value></Column>" &
+            "</Columns></File>" &
+            "<File Alias=""M"" Name=""m.csv"" HasHeader=""True"" Delimiter="","" SaveTo=""merged.csv""><Columns>" &
+            "<Column Name=""Id""><Unique><Action><Merge><Concatenate Column=""Note""><SourceColumn Name=""Note""/>" &
+            "<StartWith>(</StartWith><EndWith>)</EndWith><JoinWith>;</JoinWith></Concatenate></Merge></Action></Unique></Column>" &
+            "<Column Name=""Note""/></Columns></File>"),
+            "o.csv", "Id,Qty,Price,Color,Low" & vbLf & "1,2,10,red,1" & vbLf & "2,0,5,blue,1" & vbLf & "3,1,150,green,1" & vbLf & "3,9,90,blue,1" & vbLf & "4,1,20,red,9" & vbLf,
+            "m.csv", "Id,Note" & vbLf & "1,a" & vbLf & "2,b" & vbLf & "1,c" & vbLf)
+        run.Run()
+        Assert.Equal("Id,Qty,Price,Color,Low" & vbLf & "1,2,10,red,1" & vbLf & "3,1,150,red,1" & vbLf & "3,9,90,blue,1" & vbLf, run.Text("valid.csv").Replace(vbCrLf, vbLf))
+        Assert.Equal("Id,Qty,Price,Color,Low" & vbLf & "3,1,150,green,1" & vbLf, run.Text("copied.csv").Replace(vbCrLf, vbLf))
+        Assert.Equal("Id,Qty,Price,Color,Low" & vbLf & "4,1,20,red,9" & vbLf, run.Text("moved.csv").Replace(vbCrLf, vbLf))
+        Assert.Equal({"""Id"",""Qty"",""Price"",""Color"",""Low"", DupeID", """3"",""1"",""150"",""green"",""1"",2", """3"",""9"",""90"",""blue"",""1"",2"},
+                     File.ReadAllLines(Path.Combine(run.Folder, "dupes.csv")))
+        Assert.Equal("Id,Note" & vbLf & "1,(a;c )" & vbLf & "2,b" & vbLf, run.Text("merged.csv").Replace(vbCrLf, vbLf))
+    End Sub
+
+    <Fact>
+    Public Sub DataErrorLogIsHtmlOrTextByItsExtension()
+        Dim rules As String = "<File Alias=""O"" Name=""o.csv"" HasHeader=""True"" Delimiter="",""><Columns>" &
+            "<Column Name=""Qty""><Value Column=""Qty"" Condition=""&gt;"" Value=""0""/></Column></Columns></File>"
+        Dim data As String = "Qty" & vbLf & "1" & vbLf & "-4" & vbLf
+        Dim html As New SchemaRun("schema.xml", SchemaRun.Xml(rules, "ErrorLog=""errors.htm"" ExecutionLog=""execution.htm"""), "o.csv", data)
+        Assert.Contains("<td>-4</td>", html.Run().Text("errors.htm"))
+        Dim text As New SchemaRun("schema.xml", SchemaRun.Xml(rules, "ErrorLog=""errors.log"" ExecutionLog=""execution.htm"""), "o.csv", data)
+        Assert.Contains("O.Qty = -4", text.Run().Text("errors.log"))
+    End Sub
+
+    <Fact>
+    Public Sub ExecutionErrorIsLoggedAndEndsTheRun()
+        Dim run As New SchemaRun("schema.xml", SchemaRun.Xml(
+            "<File Alias=""O"" Name=""missing.csv"" HasHeader=""True"" Delimiter="",""><Columns><Column Name=""Qty""/></Columns></File>",
+            "ErrorLog=""errors.htm"" ExecutionLog=""execution.txt"""))
+        run.Run()
+        Assert.False(run.Result)
+        Assert.Contains("missing.csv", run.Schema.ExecutionErrorText)
+        Assert.Contains(run.Schema.ExecutionErrorText, run.Text("execution.txt"))
+    End Sub
+
+    <Fact>
+    Public Sub SynonymsAndConstantsInPaths()
+        Dim run As New SchemaRun("schema.xml", SchemaRun.Xml(
+            "<File Alias=""O"" Name=""o.csv"" HasHeader=""True"" Delimiter="","" SaveTo=""valid-[Constant(&quot;Tag&quot;)].csv""><Columns>" &
+            "<Column Name=""Color""><Expression VB=""Synonym(&quot;colors&quot;, Field(&quot;Color&quot;))"" Condition=""="" Value=""red""/></Column>" &
+            "</Columns></File><Constants><Constant Name=""Tag"" Value=""t1""/></Constants>" &
+            "<Synonyms><Synonym Name=""colors"" File=""colors.txt"" Delimiter="",""/></Synonyms>"),
+            "o.csv", "Color" & vbLf & "red" & vbLf & "crimson" & vbLf & "navy" & vbLf, "colors.txt", "red,crimson,scarlet" & vbLf & "blue,navy" & vbLf)
+        Assert.Equal({"O.Color=navy"}, run.Run().Errors)
+        Assert.True(File.Exists(Path.Combine(run.Folder, "valid-t1.csv")))
+    End Sub
+
+    <Fact>
+    Public Sub SettingTheReturnedHandleStopsTheChecks()
+        Dim data As New Text.StringBuilder("Qty" & vbLf)
+        For i As Integer = 1 To 20000
+            data.Append(i).Append(vbLf)
+        Next
+        Dim run As New SchemaRun("schema.xml", SchemaRun.Xml(
+            "<File Alias=""O"" Name=""o.csv"" HasHeader=""True"" Delimiter="",""><Columns><Column Name=""Qty""><Unique/></Column></Columns></File>"),
+            "o.csv", data.ToString())
+        run.Load()
+        Dim done As New Threading.ManualResetEvent(False)
+        AddHandler run.Schema.Validated, Sub(sender, e) done.Set()
+        run.Schema.RunChecks().Set()
+        Assert.True(done.WaitOne(60000))
+        Assert.Contains("interupted", run.Schema.ExecutionErrorText)
+    End Sub
+
+End Class
