@@ -493,7 +493,7 @@ Public MustInherit Class DataSource
             column.InitiateInRules()
         Next
         If Not String.IsNullOrEmpty(_record_saver_name) Then
-            Me._valid_saver = Me.Schema.RecordSavers(_record_saver_name)
+            Me._valid_saver = Me.Schema.RecordSavers.Item(_record_saver_name)
         End If
     End Sub
     Public Sub Load(ByVal wait As AutoResetEvent, ByVal rows As Integer)

@@ -80,7 +80,7 @@ Namespace DataSources
             Next
         End Sub
 
-        Friend Sub AddRecord(ByVal dataReader As System.Data.OleDb.OleDbDataReader)
+        Friend Sub AddRecord(ByVal dataReader As OleDbDataReader)
             Dim Value As String
             Dim recordDataList As New List(Of String)
 
