@@ -26,7 +26,7 @@ Public Class AttributeComboBox
             ' The command must exist before definition.Sql is called, since AddCondition adds
             ' parameters to it.
             _cmd = New OleDbCommand
-            _cmd.Connection = _conn.Connection
+            _cmd.Connection = _conn.InnerConnection
 
             Dim evt As FlatFileLibrary.ControlWhereConditionAdded = AddressOf AddCondition
             ' Building the SQL calls AddCondition once per parent attribute, which sets _dependant
@@ -46,7 +46,7 @@ Public Class AttributeComboBox
     Private WithEvents _operator_combo As ComboBox
     Dim _operator As String
 
-    Friend Property [Attribute]() As String
+    Friend Property [Attribute]() As String Implements IAttributeControl.Attribute
         Get
             Return _attribute_name
         End Get
@@ -55,7 +55,7 @@ Public Class AttributeComboBox
         End Set
     End Property
 
-    Friend ReadOnly Property Type() As AttributeControlTypes
+    Friend ReadOnly Property Type() As AttributeControlTypes Implements IAttributeControl.Type
         Get
             Return AttributeControlTypes.ComboBox
         End Get
@@ -102,7 +102,7 @@ Public Class AttributeComboBox
             If _operator_combo IsNot Nothing Then
                 Return FlatFileLibrary.ConditionTypeParser.GetOperatorType(_operator_combo.Text, Me.AttributeValue)
             Else
-                Return FlatFileLibrary.EnumOperator.NotSet
+                Return FlatFileLibrary.EnumOperator.IsNotSet
             End If
         End Get
     End Property
@@ -148,7 +148,7 @@ Public Class AttributeComboBox
         _cmd.Parameters.Add(param)
     End Sub
 
-    Public ReadOnly Property Command() As OleDb.OleDbCommand
+    Public ReadOnly Property Command() As OleDbCommand
         Get
             Return _cmd
         End Get

@@ -21,7 +21,7 @@ Public Class AttributeDateTimePicker
     ''' </summary>
     Dim _value As System.DateTime = DateAndTime.Now()
 
-    Friend Property [Attribute]() As String
+    Friend Property [Attribute]() As String Implements IAttributeControl.Attribute
         Get
             Return _attribute_name
         End Get
@@ -136,7 +136,7 @@ Public Class AttributeDateTimePicker
         MyBase.OnCreateControl()
     End Sub
 
-    Friend ReadOnly Property Type() As AttributeControlTypes
+    Friend ReadOnly Property Type() As AttributeControlTypes Implements IAttributeControl.Type
         Get
             Return AttributeControlTypes.DateTimePicker
         End Get
@@ -178,7 +178,7 @@ Public Class AttributeDateTimePicker
             If _operator_combo IsNot Nothing Then
                 Return FlatFileLibrary.ConditionTypeParser.GetOperatorType(_operator_combo.Text, Me.AttributeValue)
             Else
-                Return FlatFileLibrary.EnumOperator.NotSet
+                Return FlatFileLibrary.EnumOperator.IsNotSet
             End If
         End Get
     End Property

@@ -13,7 +13,7 @@ Public Class AttributeTextBox
     End Sub
 
     Private _attribute_name As String
-    Friend Property [Attribute]() As String
+    Friend Property [Attribute]() As String Implements IAttributeControl.Attribute
 
         Get
             Return _attribute_name
@@ -23,7 +23,7 @@ Public Class AttributeTextBox
         End Set
     End Property
 
-    Friend ReadOnly Property Type() As AttributeControlTypes
+    Friend ReadOnly Property Type() As AttributeControlTypes Implements IAttributeControl.Type
         Get
             Return AttributeControlTypes.TextBox
         End Get
@@ -65,7 +65,7 @@ Public Class AttributeTextBox
             If _operator_combo IsNot Nothing Then
                 Return FlatFileLibrary.ConditionTypeParser.GetOperatorType(_operator_combo.Text, Me.AttributeValue)
             Else
-                Return FlatFileLibrary.EnumOperator.NotSet
+                Return FlatFileLibrary.EnumOperator.IsNotSet
             End If
         End Get
     End Property

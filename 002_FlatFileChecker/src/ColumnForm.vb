@@ -18,21 +18,21 @@ Public Class ColumnForm
   End Sub
 
   Public Sub SetControlsForFile(ByVal type As EnumFileType)
-    If type = EnumFileType.FixedPosFile Then
+    If type = EnumFileType.Fixed Then
       ' Assumes DataColumnCreator returned a FixedPositionFileColumn for a fixed position file;
       ' any other type throws InvalidCastException here.
       Dim ffcol As FixedPositionFileColumn = DirectCast(_col, FixedPositionFileColumn)
       txtStartAt.Text = ffcol.StartAt.ToString(System.Globalization.CultureInfo.InvariantCulture)
       txtFieldLength.Text = ffcol.Length.ToString(System.Globalization.CultureInfo.InvariantCulture)
     End If
-    txtStartAt.Visible = type = EnumFileType.FixedPosFile
-    lblStartAt.Visible = type = EnumFileType.FixedPosFile
-    txtFieldLength.Visible = type = EnumFileType.FixedPosFile
-    lblFieldLength.Visible = type = EnumFileType.FixedPosFile
+    txtStartAt.Visible = type = EnumFileType.Fixed
+    lblStartAt.Visible = type = EnumFileType.Fixed
+    txtFieldLength.Visible = type = EnumFileType.Fixed
+    lblFieldLength.Visible = type = EnumFileType.Fixed
 
 
-    lblIndex.Visible = type <> EnumFileType.FixedPosFile
-    txtIndex.Visible = type <> EnumFileType.FixedPosFile
+    lblIndex.Visible = type <> EnumFileType.Fixed
+    txtIndex.Visible = type <> EnumFileType.Fixed
 
     ' Expression controls are hidden for file columns; SetControlsForColumn shows them again only
     ' for expression columns.
@@ -44,17 +44,17 @@ Public Class ColumnForm
     lblExpression.Visible = False
     txtExpression.Visible = False
     Select Case col.ColumnType
-      Case DataColumnType.FileColumn
+      Case DataColumnType.File
         Dim fcol As FileColumn = DirectCast(col, FileColumn)
         Select Case fcol.FileColumnType
-          Case FileColumnType.DelimitedFileColumn
-            SetControlsForFile(EnumFileType.DelimitedFile)
+          Case FileColumnType.Delimited
+            SetControlsForFile(EnumFileType.Delimited)
             chkOptional.Visible = True
-          Case FileColumnType.FixedPositionFileColumn
-            SetControlsForFile(EnumFileType.FixedPosFile)
+          Case FileColumnType.FixLength
+            SetControlsForFile(EnumFileType.Fixed)
             chkOptional.Visible = False
         End Select
-      Case DataColumnType.ColumnExpressed
+      Case DataColumnType.Expression
         txtStartAt.Visible = False
         lblStartAt.Visible = False
         txtFieldLength.Visible = False
@@ -119,16 +119,16 @@ Public Class ColumnForm
       Return False
     End If
     Select Case _col.ColumnType
-      Case DataColumnType.ColumnExpressed
+      Case DataColumnType.Expression
         If Not CustomGeneralFunctions.RequiredTextBoxCheck(txtExpression) Then
           errProvider.SetError(txtExpression, "Please provide expression.")
           Return False
         End If
-      Case DataColumnType.FileColumn
+      Case DataColumnType.File
         Dim tmpInt As Integer
         Dim fcol As FileColumn = DirectCast(_col, FileColumn)
         Select Case fcol.FileColumnType
-          Case FileColumnType.DelimitedFileColumn
+          Case FileColumnType.Delimited
             ' An empty index is allowed for delimited columns; the Index getter then returns -1,
             ' which is stored in IndexInSchema.
             If CustomGeneralFunctions.RequiredTextBoxCheck(txtIndex) Then
@@ -137,7 +137,7 @@ Public Class ColumnForm
                 Return False
               End If
             End If
-          Case FileColumnType.FixedPositionFileColumn
+          Case FileColumnType.FixLength
             ' Both numbers are checked here so that the CInt calls in CloseForm get numeric text.
             If Not Integer.TryParse(txtStartAt.Text, tmpInt) Then
               errProvider.SetError(txtStartAt, "Please provide a nubmer as starting position of the filed.")
@@ -221,20 +221,20 @@ Public Class ColumnForm
           _col.DataSource.AddColumnToLoad(_col)
         End If
         Select Case _col.ColumnType
-          Case DataColumnType.FileColumn
+          Case DataColumnType.File
             Dim fcol As FileColumn = DirectCast(_col, FileColumn)
             ' For file columns this always writes Index, so an empty or non-numeric txtIndex
             ' stores -1.
             fcol.IndexInSchema = Me.Index
             Select Case fcol.FileColumnType
-              Case FileColumnType.FixedPositionFileColumn
+              Case FileColumnType.FixLength
                 Dim fpcol As FixedPositionFileColumn = DirectCast(_col, FixedPositionFileColumn)
                 fpcol.Length = CInt(txtFieldLength.Text)
                 fpcol.StartAt = CInt(txtStartAt.Text)
               Case Else
                 'do nothing
             End Select
-          Case DataColumnType.ColumnExpressed
+          Case DataColumnType.Expression
             Dim expr As ExpressionColumn = DirectCast(_col, ExpressionColumn)
             expr.Expression = txtExpression.Text
         End Select

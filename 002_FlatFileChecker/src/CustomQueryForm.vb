@@ -263,7 +263,7 @@ Public Class CustomQueryForm
             Me.cmbFieldOperator.Text = ConditionTypeParser.GetOperatorType(value.Condition)
             Me.txtValue.Text = value.Value
 
-        ElseIf fld.FieldConditionType = FieldConditionType.Map Then
+        ElseIf fld.FieldConditionType = FieldConditionType.Mapping Then
             Me.rbMap.Checked = True
         End If
     End Sub
@@ -282,7 +282,7 @@ Public Class CustomQueryForm
         Else
             ' Mapped conditions always compare with Equal, and the value and operator boxes are
             ' ignored.
-            fld = New MappedFieldCondition(_column, fldName, EnumOperator.Equal, type)
+            fld = New MappedFieldCondition(_column, fldName, EnumOperator.IsEqual, type)
         End If
 
         Return fld

@@ -11,16 +11,16 @@ Public Class DataColumnNode
         Me.Column = column
         Me.Text = CType(column, TableColumn).Name
         Select Case column.ColumnType
-            Case DataColumnType.Text
+            Case DataColumnType.File
                 Me.ImageIndex = 13
                 Me.SelectedImageIndex = 13
-            Case DataColumnType.AutoIncrement
+            Case DataColumnType.Expression
                 Me.ImageIndex = 11
                 Me.SelectedImageIndex = 11
-            Case DataColumnType.Number
+            Case DataColumnType.External
                 Me.ImageIndex = 11
                 Me.SelectedImageIndex = 11
-            Case DataColumnType.Unknown
+            Case DataColumnType.None
                 Me.ImageIndex = 11
                 Me.SelectedImageIndex = 11
         End Select

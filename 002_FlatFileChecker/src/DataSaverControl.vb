@@ -177,14 +177,14 @@ Public Class DataSaverControl
                     ' This selects Source.ValidSaver rather than value, so Source must already be
                     ' set.
                     cmbDbRecordSavers.SelectedItem = Source.ValidSaver
-                Case DataSources.RecordSaverType.FileRecordSaver
+                Case DataSources.RecordSaverType.TextFile
                     chkSaveValid.Checked = True
                     rbSaveToFile.Checked = True
                     btnEvalSaveTo.Visible = True
                     btnEvalSaveTo.Enabled = True
                     Dim fileSaver As FileRecordSaver = DirectCast(value, FileRecordSaver)
                     txtSaveTo.Text = fileSaver.Path
-                Case DataSources.RecordSaverType.NoSave
+                Case DataSources.RecordSaverType.Dummy
                     chkSaveValid.Checked = False
             End Select
         End Set

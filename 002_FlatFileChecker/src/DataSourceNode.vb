@@ -10,7 +10,7 @@ Public Class DataSourceNode
             Case DataSources.SourceType.flatfile
                 Me.ImageIndex = 10
                 Me.SelectedImageIndex = 10
-            Case DataSources.SourceType.Table
+            Case DataSources.SourceType.Database
                 Me.ImageIndex = 12
                 Me.SelectedImageIndex = 12
         End Select

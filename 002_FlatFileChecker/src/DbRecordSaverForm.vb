@@ -107,7 +107,7 @@ Public Class DbRecordSaverForm
             Else
                 _record_saver.AliasName = Me.txtAlias.Text
 
-                If _record_saver.RecordSaverType = DataSources.RecordSaverType.DatabaseRecordSaver Then
+                If _record_saver.RecordSaverType = DataSources.RecordSaverType.Database Then
                     recSaver = DirectCast(_record_saver, DataSources.DatabaseRecordSaver)
 
                     recSaver.TableName = Me.cmbTableName.Text
@@ -163,7 +163,7 @@ Public Class DbRecordSaverForm
 
         If _record_saver IsNot Nothing Then
 
-            If _record_saver.RecordSaverType = DataSources.RecordSaverType.DatabaseRecordSaver Then
+            If _record_saver.RecordSaverType = DataSources.RecordSaverType.Database Then
                 Me.txtAlias.Text = _record_saver.AliasName
                 Dim dbRecSaver As DataSources.DatabaseRecordSaver = DirectCast(_record_saver, DataSources.DatabaseRecordSaver)
 
@@ -274,7 +274,7 @@ Public Class DbRecordSaverForm
     Private Sub cmbConnection_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbConnection.SelectedIndexChanged
         If Me.cmbConnection.SelectedItem IsNot Nothing Then
 
-            Dim conn As OleDb.OleDbConnection = DirectCast(Me.cmbConnection.SelectedItem, Connection).Connection
+            Dim conn As OleDbConnection = DirectCast(Me.cmbConnection.SelectedItem, Connection).InnerConnection
             Me.cmbTableName.Items.Clear()
             Try
 
@@ -374,7 +374,7 @@ Public Class DbRecordSaverForm
 
             Dim tablename As String = Me.cmbTableName.Text
 
-            Dim conn As OleDb.OleDbConnection = DirectCast(Me.cmbConnection.SelectedItem, Connection).Connection
+            Dim conn As OleDbConnection = DirectCast(Me.cmbConnection.SelectedItem, Connection).InnerConnection
 
             Try
 

@@ -162,9 +162,9 @@ Public Class FileForm
     Public ReadOnly Property FileType() As EnumFileType
         Get
             If rbDelimited.Checked Then
-                Return EnumFileType.DelimitedFile
+                Return EnumFileType.Delimited
             Else
-                Return EnumFileType.FixedPositionFile
+                Return EnumFileType.Fixed
             End If
         End Get
     End Property
@@ -340,7 +340,7 @@ Public Class FileForm
                     .Comment = txtComment.Text
                 End With
 
-                If FileType = EnumFileType.DelimitedFile Then
+                If FileType = EnumFileType.Delimited Then
                     Dim file As DelimitedFile = DirectCast(_file, DelimitedFile)
                     file.Delimiter = Delimiter
                     file.Qualifier = txtQualifier.Text
@@ -351,7 +351,7 @@ Public Class FileForm
                     Else
                         _file.AllowCarriageReturn = False
                     End If
-                ElseIf FileType = EnumFileType.FixedPositionFile Then
+                ElseIf FileType = EnumFileType.Fixed Then
                     Dim file As FixedPositionFile = DirectCast(_file, FixedPositionFile)
                     ' An empty match pattern leaves the file's existing MatchRegExp unchanged.
                     If String.IsNullOrEmpty(txtLineMatch.Text) = False Then

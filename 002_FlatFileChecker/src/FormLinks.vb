@@ -264,7 +264,7 @@ ErrHand:
 
     ' Key columns get image 9 in a square as tall as the item, and the text is shifted right by
     ' that height.
-    If column.ColumnType = DataColumnType.Key Then
+    If column.ColumnType = DataColumnType.External Then
       Dim DrawRect As New Rectangle(e.Bounds.Location, New Size(e.Bounds.Height, e.Bounds.Height))
       Dim Img As Icon
       drawBrush = Brushes.DarkSlateBlue

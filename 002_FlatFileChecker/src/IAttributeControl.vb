@@ -10,5 +10,7 @@ Public Interface IAttributeControl
     ReadOnly Property ConditionVisible() As Boolean
     Property ConditionText() As String
     Sub AddToForm(ByVal owner As Panel, ByVal comboEnabled As Boolean)
+    ReadOnly Property Type() As AttributeControlTypes
+    ReadOnly Property Attribute() As String
 
 End Interface

@@ -68,7 +68,7 @@ Public Class MainForm
     End Sub
 
     Private Sub mFileAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mFileAdd.Click, menuItemAddSourceFile.Click
-        AddDataSource(SourceType.File)
+        AddDataSource(SourceType.FlatFile)
     End Sub
 
     Private Sub mFileDelete_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mFileDelete.Click, menuItemDeleteSourceFile.Click
@@ -247,13 +247,13 @@ L0:
         ' refresh.
         Select Case DataSourceTypeIdentifier.IdentifyType(source)
 
-            Case SourceType.File
+            Case SourceType.FlatFile
                 Dim form As New FileForm(CType(source, FlatFile))
                 form.chkGetColumnNames.Checked = GetColumns
                 result = form.ShowDialog(Me)
                 If result = Windows.Forms.DialogResult.OK Then source = form.Datasource
 
-            Case SourceType.OleDb
+            Case SourceType.Database
                 Dim form As New OleDbSourceForm(CType(source, OleDbDataSource))
                 result = form.ShowDialog(Me)
                 If result = Windows.Forms.DialogResult.OK Then source = form.Datasource
@@ -434,13 +434,13 @@ L0:
         Dim result As Windows.Forms.DialogResult
         Dim df As IDataSourceForm
         Select Case type
-            Case FlatFileLibrary.DataSources.SourceType.File
+            Case FlatFileLibrary.DataSources.SourceType.FlatFile
                 Dim form As New FileForm(_schema)
                 form.chkGetColumnNames.Checked = True
                 result = form.ShowDialog(Me)
                 df = form
 
-            Case SourceType.OleDb
+            Case SourceType.Database
                 Dim form As New OleDbSourceForm(_schema)
                 result = form.ShowDialog(Me)
                 df = form
@@ -506,7 +506,7 @@ READ_RESULT:
             Return
         End Try
 
-        Me.Text = _schema.SchemaName
+        Me.Text = _schema.Name
         PopulateControls()
         SchemaChanged(False)
         btnErrorLog.Enabled = False
@@ -727,7 +727,7 @@ READ_RESULT:
                 fileWatcher.EnableRaisingEvents = True
             End Try
             SchemaChanged(False)
-            Me.Text = _schema.SchemaName
+            Me.Text = _schema.Name
         Else : SaveAs()
         End If
     End Sub
@@ -767,7 +767,7 @@ READ_RESULT:
             SaveAs()
         End If
         SchemaChanged(False)
-        Me.Text = _schema.SchemaName
+        Me.Text = _schema.Name
 
     End Sub
 
@@ -1082,9 +1082,9 @@ READ_RESULT:
             If form.rbtCustom.Checked Then
                 _schema.TransformationLocation = form.txtCustomURI.Text
             ElseIf form.rbtOnline.Checked Then
-                _schema.TransformationLocationType = XsltLocation.Internet
+                _schema.TransformationLocationType = XsltLocation.Online
             ElseIf form.rbtOffline.Checked Then
-                _schema.TransformationLocationType = XsltLocation.Local
+                _schema.TransformationLocationType = XsltLocation.Home
             End If
             SchemaChanged(True)
         End If
@@ -1225,12 +1225,12 @@ READ_RESULT:
         Dim df As DataSource
         Dim sourceForm As Form
         Select Case node.Source.SourceType
-            Case SourceType.File
+            Case SourceType.FlatFile
                 _source_copy.Attributes("Alias").Value = "<File Copy>"
                 Dim f As FlatFile = FlatFileCreator.Create(_source_copy, _schema)
                 df = f
                 sourceForm = New FileForm(f)
-            Case SourceType.OleDb
+            Case SourceType.Database
                 _source_copy.Attributes("Alias").Value = "<Source Copy>"
                 df = DataSourceCreator.Create(_source_copy, _schema)
                 sourceForm = New OleDbSourceForm(CType(df, OleDbDataSource))
@@ -1333,7 +1333,7 @@ READ_RESULT:
 
 
     Private Sub AddDbTableToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddDbTableToolStripMenuItem.Click
-        AddDataSource(SourceType.OleDb)
+        AddDataSource(SourceType.Database)
     End Sub
 
     Private Sub treeSourceDefinitions_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles treeSourceDefinitions.Resize

@@ -18,7 +18,7 @@ Public Class MergeActionForm
 
         ' Only a merge action of this type is loaded into the form; otherwise the form opens
         ' blank.
-        If rule.Action IsNot Nothing AndAlso rule.Action.Type = EnumActionType.MergeSpecifiedColumns Then
+        If rule.Action IsNot Nothing AndAlso rule.Action.Type = EnumActionType.Merge Then
             _merge_action = DirectCast(rule.Action, MergeRows)
         End If
 

@@ -55,7 +55,7 @@ Public Class PreviewDataForm
     Private Sub LoadData(ByVal rows As Integer)
         Dim evt As AutoResetEvent = New AutoResetEvent(False)
         'check to see if needs to initiate the file before accessing data
-        If _table.SourceType = SourceType.TextFile Then
+        If _table.SourceType = SourceType.FlatFile Then
             ' Text files must be initiated before Load can read them.
             DirectCast(_table, FlatFile).Initiate()
         End If
@@ -206,7 +206,7 @@ Public Class PreviewDataForm
             Dim column As DataGridViewColumn
             Dim colSource As DataColumn
             For Each colSource In _table.AllColumns
-                If colSource.ColumnType = DataColumnType.Calculated Then
+                If colSource.ColumnType = DataColumnType.Expression Then
                     For Each column In .Columns
                         If colSource.Name = column.Name Then
                             column.HeaderCell.Style.BackColor = Color.DarkSlateGray
@@ -226,7 +226,7 @@ Public Class PreviewDataForm
         With grdDataPreview
             If _table.Errors IsNot Nothing AndAlso _table.Errors.Count > 0 Then
 
-                For Each err In _table.Errors
+                For Each err As DataError In _table.Errors
                     'row is the record number in data source, which
                     'can be diference from the row index in grid view
                     row = err.Row
@@ -633,7 +633,7 @@ Public Class PreviewDataForm
                 row = r.Cells(_RowColumn).Value
                 ' Every error is checked for every row, so the cost grows with rows times errors.
                 ' The progress bar is there for that reason.
-                For Each err In _table.Errors
+                For Each err As DataError In _table.Errors
                     If err.Row = row Then
                         isError = True
                     End If

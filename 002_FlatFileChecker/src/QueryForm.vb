@@ -30,7 +30,7 @@ Public Class QueryForm
         ' _query must be set before this is called. RowCount restores the count and operator,
         ' while Exists and NotExists only need their radio button checked.
         Select Case _query.Cardinality
-            Case CardinalityType.RowCount
+            Case CardinalityType.Condition
                 rbMyRowCount.Checked = True
                 ' A RowCount cardinality assumes the query is a CardinalityQueryChecker. Any other
                 ' type makes this cast throw InvalidCastException.

@@ -42,19 +42,19 @@ Public Class RuleTreeNode
     Public Shared Function Create(ByVal check As IDataRule) As RuleTreeNode
         Dim node As RuleTreeNode = Nothing
         Select Case check.Type
-            Case DataRuleType.ValueGreaterThan, DataRuleType.ValueLessThan
+            Case DataRuleType.Value, DataRuleType.Length
                 node = New RuleTreeNode(CType(check, ValueCompareChecker))
             Case DataRuleType.Required
                 node = New RuleTreeNode(CType(check, RequiredChecker))
-            Case DataRuleType.Unique, DataRuleType.UniqueList
+            Case DataRuleType.Unique, DataRuleType.MultipleColumnUnique
                 node = New RuleTreeNode(CType(check, UniqueChecker))
-            Case DataRuleType.All, DataRuleType.Any, DataRuleType.None
+            Case DataRuleType.AndContainer, DataRuleType.OrContainer, DataRuleType.NotContainer
                 node = New RuleTreeNode(CType(check, ChecksCollection))
             Case DataRuleType.Compare
                 node = New RuleTreeNode(CType(check, FieldsCompareChecker))
-            Case DataRuleType.QueryData
+            Case DataRuleType.Query
                 node = New RuleTreeNode(CType(check, QueryChecker))
-            Case DataRuleType.VBExpression
+            Case DataRuleType.Expression
                 node = New RuleTreeNode(CType(check, VBExpressionChecker))
             Case Else
                 Throw New System.NotImplementedException("Node can not be created for this rule type: " & [Enum].GetName(GetType(DataRuleType), check.Type) & ".")
@@ -96,13 +96,13 @@ Public Class RuleTreeNode
 
         ' Chooses the icon from the collection kind: Any 1, None 5, All 4.
         Select Case CType(check, GeneralChecker).Type
-            Case DataRuleType.Any
+            Case DataRuleType.OrContainer
                 ImageIndex = 1
                 SelectedImageIndex = 1
-            Case DataRuleType.None
+            Case DataRuleType.NotContainer
                 ImageIndex = 5
                 SelectedImageIndex = 5
-            Case DataRuleType.All
+            Case DataRuleType.AndContainer
                 ImageIndex = 4
                 SelectedImageIndex = 4
         End Select
@@ -153,12 +153,12 @@ Public Class RuleTreeNode
                 Return "Rules for " & CType(Check.Column, TableColumn).FullName
             End If
             Select Case _check.Type
-                Case DataRuleType.Any
+                Case DataRuleType.OrContainer
                     If _isWhere Then
                         Return "Where"
                     End If
                     Return _check.RuleName
-                Case DataRuleType.None, DataRuleType.All
+                Case DataRuleType.NotContainer, DataRuleType.AndContainer
                     Return _check.RuleName
                 Case Else
                     Return _check.DataRuleMessage

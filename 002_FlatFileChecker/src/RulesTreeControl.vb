@@ -125,13 +125,13 @@ Public Class RulesTreeControl
                     ' Hovering over an AND, OR or NOT group selects that group to show where the
                     ' check will land.
                     Select Case targNodeCast.Check.Type
-                        Case FlatFileLibrary.DataRuleType.AndGroup
+                        Case FlatFileLibrary.DataRuleType.AndContainer
                             treeChecks.SelectedNode = targNode
                             e.Effect = DragDropEffects.Move
-                        Case FlatFileLibrary.DataRuleType.OrGroup
+                        Case FlatFileLibrary.DataRuleType.OrContainer
                             treeChecks.SelectedNode = targNode
                             e.Effect = DragDropEffects.Move
-                        Case FlatFileLibrary.DataRuleType.NotGroup
+                        Case FlatFileLibrary.DataRuleType.NotContainer
                             treeChecks.SelectedNode = targNode
                             e.Effect = DragDropEffects.Move
                         Case Else
@@ -177,9 +177,9 @@ Public Class RulesTreeControl
                         ' Visibility is set again on each click because both menus are shared by
                         ' all nodes.
                         Select Case selectedNode.Check.Type
-                            Case FlatFileLibrary.DataRuleType.AndGroup,
-                                 FlatFileLibrary.DataRuleType.OrGroup,
-                                 FlatFileLibrary.DataRuleType.NotGroup
+                            Case FlatFileLibrary.DataRuleType.AndContainer,
+                                 FlatFileLibrary.DataRuleType.OrContainer,
+                                 FlatFileLibrary.DataRuleType.NotContainer
                                 menuContainerDelete.Visible = ShowMenuDelete(selectedNode)
                                 menuContainerActions.Visible = ShowMenuAction(selectedNode)
                                 menuContainerAddWhere.Visible = CanAddWhere(selectedNode)
@@ -236,14 +236,14 @@ Public Class RulesTreeControl
         Dim editItem As FlatFileLibrary.IDataRule = Nothing
         If Not rule Is Nothing Then
             Select Case rule.Type
-                Case FlatFileLibrary.DataRuleType.AndGroup, FlatFileLibrary.DataRuleType.OrGroup, FlatFileLibrary.DataRuleType.NotGroup
+                Case FlatFileLibrary.DataRuleType.AndContainer, FlatFileLibrary.DataRuleType.OrContainer, FlatFileLibrary.DataRuleType.NotContainer
                     Exit Sub
-                Case FlatFileLibrary.DataRuleType.Required, FlatFileLibrary.DataRuleType.TableTemplateQuery
+                Case FlatFileLibrary.DataRuleType.Required
                     Exit Sub
                 Case FlatFileLibrary.DataRuleType.Length, FlatFileLibrary.DataRuleType.Value
                     editItem = CType(rule, FlatFileLibrary.ValueCompareChecker)
                     form = New ValueRuleForm(editItem)
-                Case FlatFileLibrary.DataRuleType.TableCustomQuery
+                Case FlatFileLibrary.DataRuleType.Query
                     Dim qRule = CType(rule, FlatFileLibrary.QueryChecker)
                     ' A custom-query check that has a QueryTemplate is edited in the template
                     ' form.
@@ -253,7 +253,7 @@ Public Class RulesTreeControl
                         form = New CustomQueryForm(qRule)
                     End If
                     editItem = qRule
-                Case FlatFileLibrary.DataRuleType.Unique, FlatFileLibrary.DataRuleType.UniqueTable
+                Case FlatFileLibrary.DataRuleType.Unique, FlatFileLibrary.DataRuleType.MultipleColumnUnique
                     Dim uRule = CType(rule, FlatFileLibrary.UniqueChecker)
                     form = New UniqueRuleForm(uRule)
                     editItem = uRule
@@ -261,11 +261,11 @@ Public Class RulesTreeControl
                     Dim compRule = CType(rule, FlatFileLibrary.FieldsCompareChecker)
                     form = New CompareRuleForm(compRule)
                     editItem = compRule
-                Case FlatFileLibrary.DataRuleType.VBExpression
+                Case FlatFileLibrary.DataRuleType.Expression
                     Dim vbRule = CType(rule, FlatFileLibrary.VBExpressionChecker)
                     form = New ExpressionRuleForm(vbRule)
                     editItem = vbRule
-                Case FlatFileLibrary.DataRuleType.EntireFileRow, FlatFileLibrary.DataRuleType.ValidationRule
+                Case FlatFileLibrary.DataRuleType.GoogleGeo, FlatFileLibrary.DataRuleType.Dummy
                     Exit Sub
                 Case Else
                     Exit Sub

@@ -371,7 +371,7 @@ L0:
                 If Not String.IsNullOrEmpty(value.AttributeValue) OrElse value.AttributeOperator = EnumOperator.IsNotNull OrElse value.AttributeOperator = EnumOperator.IsNull Then
                     ' When the condition is hidden, the operator is always Equal.
                     If Not value.ConditionVisible Then
-                        Me.Query.AddField(New ValueFieldCondition(value.Attribute, value.AttributeValue, EnumOperator.Equal, Me.Query))
+                        Me.Query.AddField(New ValueFieldCondition(value.Attribute, value.AttributeValue, EnumOperator.IsEqual, Me.Query))
                     Else
                         Me.Query.AddField(New ValueFieldCondition(value.Attribute, value.AttributeValue, value.AttributeOperator, Me.Query))
                     End If

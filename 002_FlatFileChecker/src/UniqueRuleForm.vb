@@ -94,7 +94,7 @@ Public Class UniqueRuleForm
             Me.lstColumns.Items.Add(itm)
         Next
 
-        If Me._rule.Type = DataRuleType.MultipleUniqueChecker Then
+        If Me._rule.Type = DataRuleType.MultipleColumnUnique Then
 
             Dim rul As MultipleUniqueChecker = Me._rule
 
@@ -148,7 +148,7 @@ Public Class UniqueRuleForm
         Me.PopulateColumns()
 
         ' Any rule type other than UniqueChecker opens in multi-column mode.
-        If Me._rule.Type = DataRuleType.UniqueChecker Then
+        If Me._rule.Type = DataRuleType.Unique Then
             Me.rbSingleColumn.Checked = True
         Else
             Me.rbMultiColumn.Checked = True
@@ -164,7 +164,7 @@ Public Class UniqueRuleForm
             Select Case Me._rule.Action.Type()
                 Case EnumActionType.Merge
                     Me.cmbAction.SelectedItem = "Merge"
-                Case EnumActionType.Report
+                Case EnumActionType.DupesReport
                     Me.cmbAction.SelectedItem = "Report"
                 Case Else
                     Me.cmbAction.SelectedItem = ""
@@ -239,7 +239,7 @@ Public Class UniqueRuleForm
                 Dim path As String = ""
 
                 'check if action already has report path
-                If Me._rule.Action IsNot Nothing AndAlso Me._rule.Action.Type() = EnumActionType.Report Then
+                If Me._rule.Action IsNot Nothing AndAlso Me._rule.Action.Type() = EnumActionType.DupesReport Then
                     path = Me._rule.Action.TargetText
                 End If
 
@@ -276,7 +276,7 @@ Public Class UniqueRuleForm
                 'enable button
                 If Me._rule.Action Is Nothing Then
                     btnText = "Create report.."
-                ElseIf Me._rule.Action.Type = EnumActionType.Report Then
+                ElseIf Me._rule.Action.Type = EnumActionType.DupesReport Then
                     btnText = "Report details.."
                 Else
                     btnText = "Replace with report.."

@@ -150,9 +150,9 @@ Public Class ValueRuleForm
         ' A new rule has nothing to load, and ShowEditPanelToAdd sets it up instead.
         If _check Is Nothing Then Exit Sub
         Select Case _check.Type
-            Case DataRuleType.Unary
+            Case DataRuleType.None
                 Exit Sub
-            Case DataRuleType.ComparisonToValue
+            Case DataRuleType.Length
                 txtFunction.Text = "Length"
                 _edit_function_visible = True
             Case DataRuleType.Compare
