@@ -7,7 +7,6 @@ Imports System.net
 ''' code, accuracy and address details from the returned KML.
 ''' </summary>
 Public Class GoogleGeo
-    Private Const geoUrl As String = "http://maps.google.com/maps/geo?q="
     Private Const key As String = "YOUR_GOOGLE_MAPS_API_KEY"
 
     Private _kml As IXPathNavigable
@@ -37,7 +36,8 @@ Public Class GoogleGeo
     End Sub
 
     Public Shared Function GetGeo(ByVal address As String) As IXPathNavigable
-        Dim uri As New Uri(geoUrl & address & "&output=xml&key=" & key)
+        ' The service address is the setting GeoUrl, which a run can point elsewhere.
+        Dim uri As New Uri(My.Settings.GeoUrl & address & "&output=xml&key=" & key)
         Dim request As HttpWebRequest = WebRequest.Create(uri)
         Dim response As HttpWebResponse = Nothing
         Dim stream As System.IO.StreamReader = Nothing

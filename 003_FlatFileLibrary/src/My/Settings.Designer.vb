@@ -79,6 +79,15 @@ Namespace My
                 Me("ExistsQuerySelect") = value
             End Set
         End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("http://maps.google.com/maps/geo?q=")>  _
+        Public ReadOnly Property GeoUrl() As String
+            Get
+                Return CType(Me("GeoUrl"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 
