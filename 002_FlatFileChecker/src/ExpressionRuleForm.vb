@@ -26,12 +26,12 @@ Public Class ExpressionRuleForm
     Public Sub New(ByVal check As VBExpressionChecker)
         Me.New(check.Parent, check.Column)
         txtExpression.Text = check.Expression
-        cmbCondition.Text = check.OperatorString
+        cmbCondition.SelectedItem = check.OperatorString
         txtValue.Text = check.Value
         txtFormat.Text = check.Format
         Select Case check.ParametersType
-            Case EnumBenchmarkType.Numeric : cmbType.Text = "Number"
-            Case EnumBenchmarkType.DateType : cmbType.Text = "DateTime"
+            Case EnumBenchmarkType.Numeric : cmbType.SelectedItem = "Number"
+            Case EnumBenchmarkType.DateType : cmbType.SelectedItem = "DateTime"
         End Select
     End Sub
 

@@ -22,7 +22,7 @@ Public Class FormAction
     Public Sub New(ByVal action As IRowAction)
         Me.New(action.Check)
         _action = action
-        cmbAction.Text = action.Type.ToString
+        cmbAction.SelectedItem = action.Type.ToString
         txtTarget.Text = action.TargetText
     End Sub
 

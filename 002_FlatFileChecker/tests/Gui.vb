@@ -9,6 +9,38 @@ Imports System.Threading
 Friend Module Gui
 
     Private ReadOnly Program As Assembly = GetType(FlatFileChecker.MainForm).Assembly
+    Private _ui As Control
+
+    ''' <summary>
+    ''' Runs a test's steps on the one thread that runs the forms' message loop, as the program's
+    ''' own thread does.
+    ''' </summary>
+    Public Sub Run(ByVal steps As Action)
+        SyncLock Program
+            If _ui Is Nothing Then
+                Dim ready As New ManualResetEvent(False)
+                Dim loopThread As New Thread(Sub()
+                                                 _ui = New Control()
+                                                 _ui.CreateControl()
+                                                 ready.Set()
+                                                 Application.Run()
+                                             End Sub)
+                loopThread.IsBackground = True
+                loopThread.SetApartmentState(ApartmentState.STA)
+                loopThread.Start()
+                ready.WaitOne()
+            End If
+        End SyncLock
+        Dim failure As Exception = Nothing
+        _ui.Invoke(New MethodInvoker(Sub()
+                                         Try
+                                             steps()
+                                         Catch ex As Exception
+                                             failure = ex
+                                         End Try
+                                     End Sub))
+        If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
+    End Sub
 
     ''' <summary>
     ''' A folder of its own with the given files; their names are joined to it.
@@ -40,8 +72,65 @@ Friend Module Gui
         Return method.Invoke(target, args)
     End Function
 
-    Public Function Field(ByVal target As Object, ByVal name As String) As Object
-        Return target.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(target)
+    ''' <summary>A member of a form that the designer declares Friend: a menu item, a field.</summary>
+    Public Function Member(ByVal target As Object, ByVal name As String) As Object
+        Dim flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
+        Dim prop As PropertyInfo = target.GetType().GetProperty(name, flags)
+        If prop IsNot Nothing Then Return prop.GetValue(target)
+        Return target.GetType().GetField(name, flags).GetValue(target)
+    End Function
+
+    ''' <summary>Clicks a menu item or button of a form.</summary>
+    Public Sub Click(ByVal target As Object, ByVal name As String)
+        Dim item As Object = Member(target, name)
+        If TypeOf item Is ToolStripItem Then
+            CType(item, ToolStripItem).PerformClick()
+        Else
+            CType(item, Button).PerformClick()
+        End If
+    End Sub
+
+    ''' <summary>MainForm with the schema of the folder opened, as the Open command does.</summary>
+    Public Function Open(ByVal folder As String, Optional ByVal schemaFile As String = "schema.xml") As FlatFileChecker.MainForm
+        Dim form As FlatFileChecker.MainForm = Main()
+        [Call](form, "OpenDefinition", IO.Path.Combine(folder, schemaFile))
+        Application.DoEvents()
+        Return form
+    End Function
+
+    ''' <summary>The schema that the form works on.</summary>
+    Public Function Schema(ByVal form As FlatFileChecker.MainForm) As FlatFileLibrary.FlatFileSchema
+        Return CType(Member(form, "_schema"), FlatFileLibrary.FlatFileSchema)
+    End Function
+
+    ''' <summary>Left-clicks a field in the source tree, which shows its rules.</summary>
+    Public Function SelectColumn(ByVal form As FlatFileChecker.MainForm, ByVal source As Integer, ByVal column As Integer) As Object
+        Dim tree As TreeView = Find(Of TreeView)(form, "treeSourceDefinitions")
+        Dim node As TreeNode = tree.Nodes(source).Nodes(column)
+        [Call](form, "treeSourceDefinitions_NodeMouseClick", tree, New TreeNodeMouseClickEventArgs(node, MouseButtons.Left, 1, 0, 0))
+        Return Member(form, "RulesTreeControl")
+    End Function
+
+    ''' <summary>Selects a node of the rules tree: the path of child indexes from the root.</summary>
+    Public Sub SelectRule(ByVal rules As Object, ByVal ParamArray path As Integer())
+        Dim tree As TreeView = CType(Member(rules, "treeChecks"), TreeView)
+        Dim node As TreeNode = tree.Nodes(0)
+        For Each i As Integer In path
+            node = node.Nodes(i)
+        Next
+        tree.SelectedNode = node
+    End Sub
+
+    ''' <summary>The schema saved by the library, read back as text.</summary>
+    Public Function Saved(ByVal form As FlatFileChecker.MainForm) As String
+        Dim s As FlatFileLibrary.FlatFileSchema = Schema(form)
+        s.Save()
+        Return Text.RegularExpressions.Regex.Replace(File.ReadAllText(s.SchemaPath), ">\s+<", "><")
+    End Function
+
+    ''' <summary>An open form of the given type.</summary>
+    Public Function OpenForm(Of T As Form)() As T
+        Return Application.OpenForms.OfType(Of T)().First()
     End Function
 
     ''' <summary>The program's My.Settings.</summary>
@@ -52,24 +141,27 @@ Friend Module Gui
     End Property
 
     ''' <summary>
-    ''' Clicks what opens a modal dialog and hands the dialog, once shown, to the given action.
+    ''' Clicks what opens a modal dialog and hands the dialog, once shown, to the given action,
+    ''' from a timer of the dialog's own message loop.
     ''' </summary>
     Public Sub WithDialog(Of T As Form)(ByVal open As Action, ByVal use As Action(Of T))
-        Dim handler As EventHandler = Nothing
-        handler = Sub(sender, e)
-                      Dim dialog As T = TryCast(Form.ActiveForm, T)
-                      If dialog Is Nothing Then
-                          For Each f As Form In Application.OpenForms
-                              If TypeOf f Is T AndAlso f.Visible Then dialog = CType(f, T)
-                          Next
-                      End If
-                      If dialog Is Nothing Then Return
-                      RemoveHandler Application.Idle, handler
-                      use(dialog)
-                  End Sub
-        AddHandler Application.Idle, handler
-        open()
-        RemoveHandler Application.Idle, handler
+        Using timer As New Windows.Forms.Timer()
+            timer.Interval = 50
+            Dim used As T = Nothing
+            AddHandler timer.Tick, Sub(sender, e)
+                                       ' A dialog still open after its action is closed, so a
+                                       ' failing step ends the test instead of hanging it.
+                                       If used IsNot Nothing Then
+                                           timer.Stop()
+                                           If used.Visible Then used.Close()
+                                           Return
+                                       End If
+                                       used = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
+                                       If used IsNot Nothing Then use(used)
+                                   End Sub
+            timer.Start()
+            open()
+        End Using
     End Sub
 
 End Module

@@ -11,14 +11,16 @@ Public Class MainFormTests
 
     <Fact>
     Public Sub OpenedSchemaShowsItsFilesAndFields()
-        Dim folder As String = Gui.Folder("orders.xml", Schema, "orders.csv", "Id,Qty" & vbLf & "1,2" & vbLf)
-        Using form As FlatFileChecker.MainForm = Gui.Main()
-            Gui.Call(form, "OpenDefinition", Path.Combine(folder, "orders.xml"))
-            Dim tree As TreeView = Gui.Find(Of TreeView)(form, "treeSourceDefinitions")
-            Assert.StartsWith("Orders", form.Text)
-            Assert.Equal({"Orders"}, tree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
-            Assert.Equal({"Id", "Qty"}, tree.Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
-        End Using
+        Gui.Run(Sub()
+            Dim folder As String = Gui.Folder("orders.xml", Schema, "orders.csv", "Id,Qty" & vbLf & "1,2" & vbLf)
+            Using form As FlatFileChecker.MainForm = Gui.Main()
+                Gui.Call(form, "OpenDefinition", Path.Combine(folder, "orders.xml"))
+                Dim tree As TreeView = Gui.Find(Of TreeView)(form, "treeSourceDefinitions")
+                Assert.StartsWith("Orders", form.Text)
+                Assert.Equal({"Orders"}, tree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+                Assert.Equal({"Id", "Qty"}, tree.Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+            End Using
+        End Sub)
     End Sub
 
 End Class

@@ -3,6 +3,7 @@
 ''' is first looked up through the indexer or when Load is called.
 ''' </summary>
 Public Class Template
+    Implements System.Xml.IHasXmlNode
     Private _name As String
     Private _path As String
     Private _owner As TemplateCollection
@@ -100,7 +101,7 @@ Public Class Template
         Return Name
     End Function
 
-    Friend Function GetNode() As System.Xml.XmlNode
+    Friend Function GetNode() As System.Xml.XmlNode Implements System.Xml.IHasXmlNode.GetNode
         ' Owner must be set first, which TemplateCollection.Add does. The element is created
         ' by the schema document but not attached to it.
         Dim node As System.Xml.XmlNode = _owner.Schema.Document.CreateElement("Template")

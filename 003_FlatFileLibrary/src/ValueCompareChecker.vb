@@ -66,13 +66,14 @@ Public Class ValueCompareChecker : Inherits CompareChecker
             Trace.WriteLineIf(GlobalErr.DefaultSwitch.TraceInfo, "Index attribute is missing.", "Reading Schema")
         End If
 
-        ' Without a Column name the rule falls back to its own column and must have an Index.
-        ' An index of -1 counts as missing.
+        ' Without a Column name the rule falls back to its own column, as GetNode writes a
+        ' top-level rule; an own column without a name must have an Index. An index of -1 counts
+        ' as missing.
         _my_column = New ColumnOrName(node.GetAttribute("Column", ""), parent)
 
         If String.IsNullOrEmpty(_my_column.Name) Then
             _my_column = New ColumnOrName(Me.Column, parent)
-            If _my_column_index = -1 Then
+            If _my_column_index = -1 AndAlso String.IsNullOrEmpty(_my_column.Name) Then
                 Throw New XmlException("Either Index or Name attribute should be provided in Column node")
             End If
         End If
