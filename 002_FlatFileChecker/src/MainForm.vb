@@ -456,7 +456,8 @@ READ_RESULT:
             Dim dfile As DataSource = df.Datasource
             _schema.AddDataSource(dfile)
             txtDragDropHelp.Visible = False
-            treeSourceDefinitions.Nodes.Add(New DataSourceNode(dfile))
+            ' The tree is rebuilt, so the new source shows its fields as well.
+            PopulateControls()
             SchemaChanged(True)
 
         Catch ex As DataSources.TableExistsException

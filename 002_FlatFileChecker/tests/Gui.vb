@@ -121,12 +121,27 @@ Friend Module Gui
         tree.SelectedNode = node
     End Sub
 
-    ''' <summary>The schema saved by the library, read back as text.</summary>
+    ''' <summary>The schema saved by the form's Save command, read back as text.</summary>
     Public Function Saved(ByVal form As FlatFileChecker.MainForm) As String
         Dim s As FlatFileLibrary.FlatFileSchema = Schema(form)
-        s.Save()
+        [Call](form, "Save")
         Return Text.RegularExpressions.Regex.Replace(File.ReadAllText(s.SchemaPath), ">\s+<", "><")
     End Function
+
+    ''' <summary>Answers the next message box with the button of that text (Yes, No, OK).</summary>
+    Public Sub Answer(ByVal button As String, ByVal open As Action)
+        WithDialog(Of Form)(open, Sub(box)
+                                      For Each c As Control In box.Controls
+                                          If TypeOf c Is Button AndAlso c.Text.Replace("&", "") = button Then CType(c, Button).PerformClick()
+                                      Next
+                                  End Sub, GetType(MessageBox))
+    End Sub
+
+    ''' <summary>Drops a file on the source tree, as from a file manager.</summary>
+    Public Sub Drop(ByVal form As FlatFileChecker.MainForm, ByVal file As String)
+        Dim data As New DataObject(DataFormats.FileDrop, New String() {file})
+        [Call](form, "SourceDefinitions_DragDrop", Find(Of TreeView)(form, "treeSourceDefinitions"), New DragEventArgs(data, 0, 0, 0, DragDropEffects.Link, DragDropEffects.Link))
+    End Sub
 
     ''' <summary>An open form of the given type.</summary>
     Public Function OpenForm(Of T As Form)() As T
@@ -144,7 +159,7 @@ Friend Module Gui
     ''' Clicks what opens a modal dialog and hands the dialog, once shown, to the given action,
     ''' from a timer of the dialog's own message loop.
     ''' </summary>
-    Public Sub WithDialog(Of T As Form)(ByVal open As Action, ByVal use As Action(Of T))
+    Public Sub WithDialog(Of T As Form)(ByVal open As Action, ByVal use As Action(Of T), Optional ByVal declaredIn As Type = Nothing)
         Using timer As New Windows.Forms.Timer()
             timer.Interval = 50
             Dim used As T = Nothing
@@ -156,7 +171,7 @@ Friend Module Gui
                                            If used.Visible Then used.Close()
                                            Return
                                        End If
-                                       used = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
+                                       used = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible AndAlso f.Modal AndAlso (declaredIn Is Nothing OrElse f.GetType().DeclaringType Is declaredIn))
                                        If used IsNot Nothing Then use(used)
                                    End Sub
             timer.Start()

@@ -1,0 +1,161 @@
+Imports System.IO
+Imports System.Net
+Imports System.Net.Sockets
+Imports Xunit
+
+''' <summary>
+''' The window program's jobs, each from MainForm as a user drives it.
+''' </summary>
+Public Class JobTests
+
+    Private Shared Function Orders() As String
+        Return Gui.Folder("orders.xml", MainFormTests.Schema, "orders.csv", "Id,Qty" & vbLf & "1,2" & vbLf & "2,0" & vbLf & "3,5" & vbLf)
+    End Function
+
+    Private Shared Function Tree(ByVal form As FlatFileChecker.MainForm) As TreeView
+        Return Gui.Find(Of TreeView)(form, "treeSourceDefinitions")
+    End Function
+
+    <Fact>
+    Public Sub SchemaIsOpenedByDropAndRecentMenuSavedAndReloadedAfterAnOutsideEdit()
+        Gui.Run(Sub()
+            Dim folder As String = Orders()
+            Dim other As String = Gui.Folder("other.xml", MainFormTests.Schema.Replace("Alias=""Orders""", "Alias=""Other"""))
+            Dim schemaFile As String = Path.Combine(folder, "orders.xml")
+            Using form As FlatFileChecker.MainForm = Gui.Main()
+                Gui.Drop(form, schemaFile)
+                Gui.Drop(form, Path.Combine(other, "other.xml"))
+                Assert.Equal("Other", Tree(form).Nodes(0).Text)
+                Dim recent As ToolStripMenuItem = CType(Gui.Member(form, "menRecentItems"), ToolStripMenuItem)
+                recent.DropDownItems.Cast(Of ToolStripItem).First(Function(i) i.Text = schemaFile).PerformClick()
+                Assert.Equal("Orders", Tree(form).Nodes(0).Text)
+                Tree(form).SelectedNode = Tree(form).Nodes(0).Nodes(1)
+                Gui.Click(form, "mColumnDelete")
+                Gui.Click(form, "SaveToolStripMenuItem")
+                Assert.DoesNotContain("Qty", File.ReadAllText(schemaFile))
+                File.WriteAllText(schemaFile, MainFormTests.Schema.Replace("Alias=""Orders""", "Alias=""Edited"""))
+                Gui.Answer("Yes", Sub() Gui.Call(form, "fileWatcher_Changed", Nothing, New FileSystemEventArgs(WatcherChangeTypes.Changed, folder, "orders.xml")))
+                Assert.Equal("Edited", Tree(form).Nodes(0).Text)
+                Gui.Click(form, "CloseToolStripMenuItem")
+                Assert.Equal(0, Tree(form).Nodes.Count)
+            End Using
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub FileSourceIsAddedWithItsHeaderEditedAndDeleted()
+        Gui.Run(Sub()
+            Dim folder As String = Orders()
+            File.WriteAllText(Path.Combine(folder, "items.csv"), "Sku,Price" & vbLf & "a,1" & vbLf)
+            Using form As FlatFileChecker.MainForm = Gui.Open(folder, "orders.xml")
+                Gui.WithDialog(Of FlatFileChecker.FileForm)(Sub() Gui.Click(form, "mFileAdd"),
+                    Sub(dialog)
+                        CType(Gui.Member(dialog, "txtFile"), TextBox).Text = Path.Combine(folder, "items.csv")
+                        CType(Gui.Member(dialog, "txtAlias"), TextBox).Text = "Items"
+                        CType(Gui.Member(dialog, "rbDelimited"), RadioButton).Checked = True
+                        CType(Gui.Member(dialog, "rbComma"), RadioButton).Checked = True
+                        CType(Gui.Member(dialog, "ckbHasHeader"), CheckBox).Checked = True
+                        Gui.Click(dialog, "btnSave")
+                    End Sub)
+                Dim items As TreeNode = Tree(form).Nodes(1)
+                Assert.Equal({"Sku", "Price"}, items.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+                Tree(form).SelectedNode = items
+                Gui.WithDialog(Of FlatFileChecker.FileForm)(Sub() Gui.Click(form, "mFileEdit"),
+                    Sub(dialog)
+                        CType(Gui.Member(dialog, "txtAlias"), TextBox).Text = "Goods"
+                        Gui.Click(dialog, "btnSave")
+                    End Sub)
+                Assert.Equal("Goods", Tree(form).Nodes(1).Text)
+                Tree(form).SelectedNode = Tree(form).Nodes(1)
+                Gui.Answer("Yes", Sub() Gui.Click(form, "mFileDelete"))
+                Assert.Equal({"Orders"}, Tree(form).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+            End Using
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub FieldsAreAddedCopiedPastedAndCalculated()
+        Gui.Run(Sub()
+            Using form As FlatFileChecker.MainForm = Gui.Open(Orders(), "orders.xml")
+                Tree(form).SelectedNode = Tree(form).Nodes(0)
+                Gui.WithDialog(Of FlatFileChecker.ColumnForm)(Sub() Gui.Click(form, "mFilesAddFieldDefault"),
+                    Sub(dialog)
+                        CType(Gui.Member(dialog, "txtName"), TextBox).Text = "Price"
+                        Gui.Click(dialog, "btnOK")
+                    End Sub)
+                Tree(form).SelectedNode = Tree(form).Nodes(0)
+                Gui.WithDialog(Of FlatFileChecker.ColumnForm)(Sub() Gui.Click(form, "mFilesAddFieldCalculated"),
+                    Sub(dialog)
+                        CType(Gui.Member(dialog, "txtName"), TextBox).Text = "Double"
+                        CType(Gui.Member(dialog, "txtExpression"), TextBox).Text = "CInt(Field(""Qty"")) * 2"
+                        Gui.Click(dialog, "btnOK")
+                    End Sub)
+                Tree(form).SelectedNode = Tree(form).Nodes(0).Nodes(1)
+                Gui.Click(form, "mColumnCopy")
+                Tree(form).SelectedNode = Tree(form).Nodes(0)
+                Gui.WithDialog(Of FlatFileChecker.ColumnForm)(Sub() Gui.Click(form, "mFilePasteField"),
+                    Sub(dialog)
+                        CType(Gui.Member(dialog, "txtName"), TextBox).Text = "Qty2"
+                        Gui.Click(dialog, "btnOK")
+                    End Sub)
+                Dim xml As String = Gui.Saved(form)
+                Assert.Contains("<Column Name=""Price"" Required=""True"" />", xml)
+                Assert.Contains("<Column Name=""Qty2""><Value Condition=""&gt;"" Value=""0"" /></Column>", xml)
+                Assert.Contains("<Expressions><Expression Name=""Double"" VB=""CInt(Field(&quot;Qty&quot;)) * 2"" /></Expressions>", xml)
+            End Using
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ChecksRunAndTheirErrorsAreShown()
+        Gui.Run(Sub()
+            Using form As FlatFileChecker.MainForm = Gui.Open(Orders(), "orders.xml")
+                Gui.Click(form, "btnRunChecks")
+                Dim status As Object = Gui.Member(form, "lblStatus")
+                Dim until As Date = Now.AddSeconds(30)
+                While CType(status, ToolStripItem).Text <> "VALIDATION COMPLETE" AndAlso Now < until
+                    Application.DoEvents()
+                End While
+                Assert.Equal("VALIDATION COMPLETE", CType(status, ToolStripItem).Text)
+                Dim rows As Integer = -1
+                Gui.WithDialog(Of FlatFileChecker.FormDataErrors)(Sub() Gui.Click(form, "btnErrorLog"),
+                    Sub(dialog)
+                        rows = dialog.Controls.Find("grdErrors", True).Cast(Of DataGridView).First().Rows.Count
+                        dialog.Close()
+                    End Sub)
+                Assert.Equal(1, rows)
+            End Using
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub NewerVersionIsOfferedFromTheProjectWebsite()
+        Dim free As New TcpListener(IPAddress.Loopback, 0)
+        free.Start()
+        Dim port As Integer = CType(free.LocalEndpoint, IPEndPoint).Port
+        free.Stop()
+        Dim site As New HttpListener()
+        site.Prefixes.Add("http://127.0.0.1:" & port & "/")
+        site.Start()
+        site.BeginGetContext(Sub(result)
+                                 Dim context As HttpListenerContext = site.EndGetContext(result)
+                                 Dim body As Byte() = Text.Encoding.ASCII.GetBytes("9.9.9" & vbLf)
+                                 context.Response.OutputStream.Write(body, 0, body.Length)
+                                 context.Response.Close()
+                             End Sub, Nothing)
+        Dim original As Object = Gui.Settings("ProjectWebsite")
+        Gui.Settings("ProjectWebsite") = "http://127.0.0.1:" & port & "/"
+        Try
+            Gui.Run(Sub()
+                Using form As FlatFileChecker.MainForm = Gui.Main()
+                    Dim menu As ToolStripMenuItem = CType(Gui.Member(form, "menuLatestVersion"), ToolStripMenuItem)
+                    Assert.Equal(" Download v.9.9.9", menu.Text)
+                End Using
+            End Sub)
+        Finally
+            Gui.Settings("ProjectWebsite") = original
+            site.Close()
+        End Try
+    End Sub
+
+End Class
