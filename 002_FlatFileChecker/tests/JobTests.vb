@@ -158,4 +158,80 @@ Public Class JobTests
         End Try
     End Sub
 
+    Private Shared Sub Choose(ByVal dialog As Form, ByVal combo As String, ByVal item As String)
+        Dim box As ComboBox = CType(Gui.Member(dialog, combo), ComboBox)
+        box.SelectedItem = box.Items.Cast(Of Object).First(Function(i) i.ToString() = item)
+    End Sub
+
+    Private Shared Sub Grid(ByVal dialog As Form, ByVal ParamArray values As String())
+        Dim rows As DataGridView = CType(Gui.Member(dialog, "grdVariables"), DataGridView)
+        rows.Rows.Add(values)
+    End Sub
+
+    <Fact>
+    Public Sub LinksLogsConstantsAndThesaurusesReachTheSchema()
+        Gui.Run(Sub()
+            Dim folder As String = Gui.Folder("schema.xml", MainFormTests.Schema.Replace("</ValidationSchema>",
+                "<File Alias=""Items"" Name=""items.csv"" HasHeader=""True"" Delimiter="","" Lookup=""True""><Columns><Column Name=""Sku""/></Columns></File></ValidationSchema>"))
+            Using form As FlatFileChecker.MainForm = Gui.Open(folder)
+                Gui.WithDialog(Of FlatFileChecker.FormLinks)(Sub() Gui.Click(form, "menuItemEditLinks"),
+                    Sub(dialog)
+                        Choose(dialog, "cmbFile", "Orders")
+                        Choose(dialog, "cmbFK", "Id")
+                        Choose(dialog, "cmbLookUp", "Items")
+                        Choose(dialog, "cmbPK", "Sku")
+                        CType(Gui.Member(dialog, "chkEnforce"), CheckBox).Checked = True
+                        Gui.Click(dialog, "btnAdd")
+                        Gui.Click(dialog, "btnSave")
+                    End Sub)
+                Gui.WithDialog(Of FlatFileChecker.FormErrorLogs)(Sub() Gui.Click(form, "ErrorLogsToolStripMenuItem"),
+                    Sub(dialog)
+                        CType(Gui.Member(dialog, "txtDataErrors"), TextBox).Text = "data.log"
+                        CType(Gui.Member(dialog, "txtExecErrors"), TextBox).Text = "exec.log"
+                        Gui.Click(dialog, "btnOK")
+                    End Sub)
+                Gui.WithDialog(Of FlatFileChecker.frmGlobalConstants)(Sub() Gui.Click(form, "menuGlobalVariables"),
+                    Sub(dialog)
+                        Grid(dialog, "MinQty", "5")
+                        Gui.Click(dialog, "btnOK")
+                    End Sub)
+                Gui.WithDialog(Of FlatFileChecker.ThesaurusesForm)(Sub() Gui.Click(form, "menySynonyms"),
+                    Sub(dialog)
+                        Grid(dialog, "colors", "colors.txt", ",")
+                        Gui.Click(dialog, "btnOK")
+                    End Sub)
+                Dim xml As String = Gui.Saved(form)
+                Assert.Contains("<Link PrimaryKey=""Sku"" ForeignKey=""Id"" Lookup=""Items"" DataFile=""Orders"" CaseSensitive=""False""><Enforce /></Link>", xml)
+                Assert.Contains("ErrorLog=""data.log"" ExecutionLog=""exec.log""", xml)
+                Assert.Contains("<Constant Name=""MinQty"" Value=""5"" />", xml)
+                Assert.Contains("<Synonym Name=""colors"" File=""colors.txt"" Delimiter="","" />", xml)
+            End Using
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub PreviewEditsAndDeletesRecordsAndAppliesTheCorrections()
+        Gui.Run(Sub()
+            Dim folder As String = Orders()
+            Using form As FlatFileChecker.MainForm = Gui.Open(folder, "orders.xml")
+                Tree(form).SelectedNode = Tree(form).Nodes(0)
+                Gui.WithDialog(Of FlatFileChecker.PreviewDataForm)(Sub() Gui.Click(form, "mFilePreview"),
+                    Sub(dialog)
+                        Dim grid As DataGridView = CType(Gui.Member(dialog, "grdDataPreview"), DataGridView)
+                        Dim qty As Integer = grid.Columns.Cast(Of DataGridViewColumn).First(Function(c) c.HeaderText = "Qty").Index
+                        ' A user's edit of a cell: its begin and end events around the new value.
+                        Gui.Call(dialog, "grdDataPreview_CellBeginEdit", grid, New DataGridViewCellCancelEventArgs(qty, 0))
+                        grid.Rows(0).Cells(qty).Value = "7"
+                        Gui.Call(dialog, "grdDataPreview_CellEndEdit", grid, New DataGridViewCellEventArgs(qty, 0))
+                        grid.ClearSelection()
+                        grid.Rows(1).Selected = True
+                        Gui.Click(dialog, "menuGridViewClickDelete")
+                        Gui.Click(dialog, "btnApplyCorrections")
+                        dialog.Close()
+                    End Sub)
+                Assert.Equal("Id,Qty" & vbLf & "1,7" & vbLf & "3,5" & vbLf, File.ReadAllText(Path.Combine(folder, "orders.csv")).Replace(vbCrLf, vbLf))
+            End Using
+        End Sub)
+    End Sub
+
 End Class
