@@ -85,8 +85,10 @@ Friend Module Gui
         Dim item As Object = Member(target, name)
         If TypeOf item Is ToolStripItem Then
             CType(item, ToolStripItem).PerformClick()
-        Else
+        ElseIf TypeOf item Is Button Then
             CType(item, Button).PerformClick()
+        Else
+            item.GetType().GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(item, New Object() {EventArgs.Empty})
         End If
     End Sub
 

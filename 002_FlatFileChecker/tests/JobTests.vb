@@ -158,7 +158,7 @@ Public Class JobTests
         End Try
     End Sub
 
-    Private Shared Sub Choose(ByVal dialog As Form, ByVal combo As String, ByVal item As String)
+    Private Shared Sub Choose(ByVal dialog As Object, ByVal combo As String, ByVal item As String)
         Dim box As ComboBox = CType(Gui.Member(dialog, combo), ComboBox)
         box.SelectedItem = box.Items.Cast(Of Object).First(Function(i) i.ToString() = item)
     End Sub
@@ -230,6 +230,94 @@ Public Class JobTests
                         dialog.Close()
                     End Sub)
                 Assert.Equal("Id,Qty" & vbLf & "1,7" & vbLf & "3,5" & vbLf, File.ReadAllText(Path.Combine(folder, "orders.csv")).Replace(vbCrLf, vbLf))
+            End Using
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub RulesAreAddedGroupedAndRemoved()
+        Gui.Run(Sub()
+            Using form As FlatFileChecker.MainForm = Gui.Open(Orders(), "orders.xml")
+                Dim rules As Object = Gui.SelectColumn(form, 0, 1)
+                Gui.SelectRule(rules)
+                Gui.WithDialog(Of FlatFileChecker.ValueRuleForm)(Sub() Gui.Click(rules, "menuContainerAddValue"),
+                    Sub(dialog)
+                        For Each combo As String In {"cmbFileAlias", "cmbColumn"}
+                            Dim box As ComboBox = CType(Gui.Member(dialog, combo), ComboBox)
+                            If box.Items.Count > 0 Then box.SelectedItem = box.Items.Cast(Of Object).Last()
+                        Next
+                        CType(Gui.Member(dialog, "cmbCondition"), ComboBox).SelectedItem = "<"
+                        CType(Gui.Member(dialog, "txtValue"), TextBox).Text = "100"
+                        Gui.Click(dialog, "btnOK")
+                    End Sub)
+                Gui.SelectRule(rules)
+                Gui.Click(rules, "menuContainerAddUnique")
+                Gui.SelectRule(rules)
+                Gui.Click(rules, "ORToolStripMenuItem")
+                Gui.SelectRule(rules, 0)
+                Gui.Click(rules, "DeleteToolStripMenuItem")
+                Dim xml As String = Gui.Saved(form)
+                Assert.Contains("<Column Name=""Qty""><Value Condition=""&lt;"" Value=""100"" /><Or /><Unique /></Column>", xml)
+            End Using
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub DatabaseTableSourceConnectionAndRecordSaverAreAdded()
+        Gui.Run(Sub()
+            Dim folder As String = Orders()
+            Dim db As String = Path.Combine(folder, "shop.db")
+            Dim connection As New OleDbConnection("Data Source=" & db)
+            connection.Open()
+            For Each sql As String In {"CREATE TABLE customers(code TEXT, name TEXT)", "CREATE TABLE valid_orders(id TEXT, qty INTEGER)"}
+                Call New OleDbCommand(sql, connection).ExecuteNonQuery()
+            Next
+            connection.Close()
+            Using form As FlatFileChecker.MainForm = Gui.Open(folder, "orders.xml")
+                Gui.WithDialog(Of FlatFileChecker.OleDbSourceForm)(Sub() Gui.Click(form, "AddDbTableToolStripMenuItem"),
+                    Sub(dialog)
+                        Gui.WithDialog(Of FlatFileChecker.ConnectionsForm)(Sub() Gui.Click(dialog, "AddConnection"),
+                            Sub(connections)
+                                CType(Gui.Member(connections, "txtName"), TextBox).Text = "shop"
+                                CType(Gui.Member(connections, "txtConnectionString"), TextBox).Text = "Data Source=" & db
+                                Gui.Click(connections, "btnAdd")
+                                connections.Close()
+                            End Sub)
+                        Choose(dialog, "cmbConnection", "shop")
+                        CType(Gui.Member(dialog, "txtAlias"), TextBox).Text = "Customers"
+                        CType(Gui.Member(dialog, "txtTable"), TextBox).Text = "customers"
+                        Gui.Click(dialog, "btnOK")
+                    End Sub)
+                Assert.Equal({"Orders", "Customers"}, Tree(form).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+                Tree(form).SelectedNode = Tree(form).Nodes(0)
+                Dim tables As String() = Nothing
+                Gui.WithDialog(Of FlatFileChecker.FileForm)(Sub() Gui.Click(form, "mFileEdit"),
+                    Sub(fileForm)
+                        Dim saver As Object = Gui.Member(fileForm, "rsRecordSaver")
+                        CType(Gui.Member(saver, "chkSaveValid"), CheckBox).Checked = True
+                        CType(Gui.Member(saver, "rbDatabase"), RadioButton).Checked = True
+                        Gui.WithDialog(Of FlatFileChecker.DbRecordSaverForm)(Sub() Gui.Click(saver, "btnNewRecordSaver"),
+                            Sub(dialog)
+                                CType(Gui.Member(dialog, "txtAlias"), TextBox).Text = "saver"
+                                Choose(dialog, "cmbConnection", "shop")
+                                Dim tableBox As ComboBox = CType(Gui.Member(dialog, "cmbTableName"), ComboBox)
+                                tables = tableBox.Items.Cast(Of Object).Select(Function(t) t.ToString()).ToArray()
+                                Choose(dialog, "cmbTableName", "valid_orders")
+                                Dim grid As DataGridView = CType(Gui.Member(dialog, "grdMappings"), DataGridView)
+                                Dim row As Integer = grid.Rows.Add()
+                                grid.Rows(row).Cells("colFileField").Value = "Qty"
+                                grid.Rows(row).Cells("colDatabaseField").Value = "qty"
+                                grid.Rows(row).Cells("colFieldType").Value = "Integer"
+                                Gui.Click(dialog, "btnOK")
+                            End Sub)
+                        Choose(saver, "cmbDbRecordSavers", "saver")
+                        Gui.Click(fileForm, "btnSave")
+                    End Sub)
+                Assert.Equal({"customers", "valid_orders"}, tables)
+                Dim xml As String = Gui.Saved(form)
+                Assert.Contains("<OleDbDataSource Alias=""Customers""", xml)
+                Assert.Contains("RecordSaver=""saver""", xml)
+                Assert.Contains("<DatabaseRecordSaver Name=""saver"" Connection=""shop"" Table=""valid_orders"">", xml)
             End Using
         End Sub)
     End Sub
