@@ -107,9 +107,10 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub ChecksRunAndTheirErrorsAreShown()
+    Public Sub ChecksRunAndTheirErrorsAreShownAndCorrected()
         Gui.Run(Sub()
-            Using form As FlatFileChecker.MainForm = Gui.Open(Orders(), "orders.xml")
+            Dim folder As String = Orders()
+            Using form As FlatFileChecker.MainForm = Gui.Open(folder, "orders.xml")
                 Gui.Click(form, "btnRunChecks")
                 Dim status As Object = Gui.Member(form, "lblStatus")
                 Dim until As Date = Now.AddSeconds(30)
@@ -120,10 +121,16 @@ Public Class JobTests
                 Dim rows As Integer = -1
                 Gui.WithDialog(Of FlatFileChecker.FormDataErrors)(Sub() Gui.Click(form, "btnErrorLog"),
                     Sub(dialog)
-                        rows = dialog.Controls.Find("grdErrors", True).Cast(Of DataGridView).First().Rows.Count
+                        Dim grid As DataGridView = CType(Gui.Member(dialog, "grdErrors"), DataGridView)
+                        rows = grid.Rows.Count
+                        ' The user corrects the value of the error and applies the correction.
+                        grid.Rows(0).Cells(3).Value = "4"
+                        Gui.Call(dialog, "grdErrors_CellEndEdit", grid, New DataGridViewCellEventArgs(3, 0))
+                        Gui.Click(dialog, "btnApplyCorrections")
                         dialog.Close()
                     End Sub)
                 Assert.Equal(1, rows)
+                Assert.Equal("Id,Qty" & vbLf & "1,2" & vbLf & "2,4" & vbLf & "3,5" & vbLf, File.ReadAllText(Path.Combine(folder, "orders.csv")).Replace(vbCrLf, vbLf))
             End Using
         End Sub)
     End Sub
