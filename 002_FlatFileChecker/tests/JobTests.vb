@@ -329,4 +329,50 @@ Public Class JobTests
         End Sub)
     End Sub
 
+    <Fact>
+    Public Sub CompareWhereCustomQueryAndEditedRules()
+        Gui.Run(Sub()
+            Dim folder As String = Gui.Folder("orders.xml", MainFormTests.Schema.Replace("<File ", "<Connection Name=""db"" ConnectionString=""Data Source=a.db""/><File "),
+                                              "orders.csv", "Id,Qty" & vbLf & "1,2" & vbLf)
+            Using form As FlatFileChecker.MainForm = Gui.Open(folder, "orders.xml")
+                Dim rules As Object = Gui.SelectColumn(form, 0, 1)
+                Gui.SelectRule(rules)
+                Gui.WithDialog(Of FlatFileChecker.CompareRuleForm)(Sub() Gui.Click(rules, "CompareFieldsToolStripMenuItem"),
+                    Sub(dialog)
+                        Choose(dialog, "cmbFileAlias", "Orders")
+                        Choose(dialog, "cmbColumn", "Qty")
+                        Choose(dialog, "cmbFileAlias2", "Orders")
+                        Choose(dialog, "cmbColumn2", "Id")
+                        Choose(dialog, "cmbCondition", ">")
+                        Gui.Click(dialog, "btnOK")
+                    End Sub)
+                Gui.SelectRule(rules)
+                Gui.WithDialog(Of FlatFileChecker.CustomQueryForm)(Sub() Gui.Click(rules, "menuContainerAddCustomQuery"),
+                    Sub(dialog)
+                        Choose(dialog, "cmbConnection", "db")
+                        CType(Gui.Member(dialog, "txtFrom"), TextBox).Text = "quantities"
+                        CType(Gui.Member(dialog, "rbExists"), RadioButton).Checked = True
+                        CType(Gui.Member(dialog, "txtFieldName"), TextBox).Text = "qty"
+                        CType(Gui.Member(dialog, "rbMap"), RadioButton).Checked = True
+                        Choose(dialog, "cmbType", "Integer")
+                        Gui.Click(dialog, "btnAdd")
+                        Gui.Click(dialog, "btnOK")
+                    End Sub)
+                ' The Value rule of the field gets a Where clause, then is edited by a double click.
+                Gui.SelectRule(rules, 0)
+                Gui.Click(rules, "menuRulesAddWhere")
+                Gui.SelectRule(rules, 0)
+                Gui.WithDialog(Of FlatFileChecker.ValueRuleForm)(Sub() Gui.Call(rules, "treeChecks_NodeMouseDoubleClick", Nothing, Nothing),
+                    Sub(dialog)
+                        CType(Gui.Member(dialog, "txtValue"), TextBox).Text = "3"
+                        Gui.Click(dialog, "btnOK")
+                    End Sub)
+                Dim xml As String = Gui.Saved(form)
+                Assert.Contains("<Compare Condition=""&gt;"" NullsEqual=""False""><Column Name=""Qty"" /><Column Name=""Id"" /></Compare>", xml)
+                Assert.Contains("<Query Connection=""db"" Exists=""True""><From>quantities</From><WhereFields><MapField Name=""qty"" Type=""Integer"" /></WhereFields></Query>", xml)
+                Assert.Contains("<Value Condition=""&gt;"" Value=""3"" />", xml)
+            End Using
+        End Sub)
+    End Sub
+
 End Class
