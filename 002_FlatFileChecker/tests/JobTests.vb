@@ -375,4 +375,34 @@ Public Class JobTests
         End Sub)
     End Sub
 
+    <Fact>
+    Public Sub FixedWidthSourceIsDefinedByItsFieldPositions()
+        Gui.Run(Sub()
+            Dim folder As String = Orders()
+            File.WriteAllText(Path.Combine(folder, "fixed.txt"), "A0112" & vbLf & "B0205" & vbLf)
+            Using form As FlatFileChecker.MainForm = Gui.Open(folder, "orders.xml")
+                Gui.WithDialog(Of FlatFileChecker.FileForm)(Sub() Gui.Click(form, "mFileAdd"),
+                    Sub(dialog)
+                        CType(Gui.Member(dialog, "txtFile"), TextBox).Text = Path.Combine(folder, "fixed.txt")
+                        CType(Gui.Member(dialog, "txtAlias"), TextBox).Text = "Fixed"
+                        CType(Gui.Member(dialog, "chkGetColumnNames"), CheckBox).Checked = False
+                        CType(Gui.Member(dialog, "rbFixedPosition"), RadioButton).Checked = True
+                        Gui.WithDialog(Of FlatFileChecker.DefineFixedWidthFileForm)(Sub() Gui.Click(dialog, "btnDefineFixedColumns"),
+                            Sub(define)
+                                For Each field As String() In {New String() {"Code", "1", "3"}, New String() {"Num", "4", "2"}}
+                                    CType(Gui.Member(define, "txtFieldName"), TextBox).Text = field(0)
+                                    CType(Gui.Member(define, "txtFieldStartAt"), TextBox).Text = field(1)
+                                    CType(Gui.Member(define, "txtFieldLength"), TextBox).Text = field(2)
+                                    Gui.Click(define, "btnAddColumn")
+                                Next
+                                Gui.Click(define, "btnSave")
+                            End Sub)
+                        Gui.Click(dialog, "btnSave")
+                    End Sub)
+                Assert.Equal({"Code", "Num"}, Tree(form).Nodes(1).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+                Assert.Contains("<Column Name=""Num"" StartAt=""4"" Length=""2"" />", Gui.Saved(form))
+            End Using
+        End Sub)
+    End Sub
+
 End Class
