@@ -167,7 +167,7 @@ Public Class JobTests
 
     Private Shared Sub Choose(ByVal dialog As Object, ByVal combo As String, ByVal item As String)
         Dim box As ComboBox = CType(Gui.Member(dialog, combo), ComboBox)
-        box.SelectedItem = box.Items.Cast(Of Object).First(Function(i) i.ToString() = item)
+        box.SelectedItem = box.Items.Cast(Of Object).First(Function(i) box.GetItemText(i) = item)
     End Sub
 
     Private Shared Sub Grid(ByVal dialog As Form, ByVal ParamArray values As String())
@@ -401,6 +401,41 @@ Public Class JobTests
                     End Sub)
                 Assert.Equal({"Code", "Num"}, Tree(form).Nodes(1).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
                 Assert.Contains("<Column Name=""Num"" StartAt=""4"" Length=""2"" />", Gui.Saved(form))
+            End Using
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TemplateQueryRuleTakesItsAttributeFromADatabaseList()
+        Gui.Run(Sub()
+            Dim folder As String = Orders()
+            Dim db As String = Path.Combine(folder, "shop.db")
+            Dim connection As New OleDbConnection("Data Source=" & db)
+            connection.Open()
+            For Each sql As String In {"CREATE TABLE kinds(code TEXT, label TEXT)", "INSERT INTO kinds VALUES ('A', 'Active'), ('R', 'Retired')"}
+                Call New OleDbCommand(sql, connection).ExecuteNonQuery()
+            Next
+            connection.Close()
+            File.WriteAllText(Path.Combine(folder, "templates.xml"), "<Templates><ByKind Name=""ByKind""><Messages><Exists>Product of this kind</Exists></Messages><Source><From>products</From><WhereFields>" &
+                "<MapField Name=""qty"" Type=""Integer""/><ValueField Name=""kind"" Type=""VarChar"" Attribute=""Kind"">" &
+                "<Control Type=""ComboBox"" Caption=""Kind""><Source><From>kinds</From><SelectFields><ValueField Name=""code""/><ValueField Name=""label""/></SelectFields></Source></Control>" &
+                "</ValueField></WhereFields></Source></ByKind></Templates>")
+            File.WriteAllText(Path.Combine(folder, "orders.xml"), MainFormTests.Schema.Replace("<File ",
+                "<Connection Name=""db"" ConnectionString=""Data Source=" & db & """/><Template Name=""tpl"" Path=""" & Path.Combine(folder, "templates.xml") & """/><File "))
+            Using form As FlatFileChecker.MainForm = Gui.Open(folder, "orders.xml")
+                Dim rules As Object = Gui.SelectColumn(form, 0, 1)
+                Gui.SelectRule(rules)
+                Gui.WithDialog(Of FlatFileChecker.TemplateQueryForm)(Sub() Gui.Click(rules, "menuContainerAddTemplateQuery"),
+                    Sub(dialog)
+                        Choose(dialog, "cmbConnection", "db")
+                        Choose(dialog, "cmbTemplate", "tpl")
+                        Choose(dialog, "cmbQueryName", "ByKind")
+                        Dim kinds As ComboBox = CType(CType(Gui.Member(dialog, "pnlAttributes"), Panel).Controls("Kind"), ComboBox)
+                        kinds.SelectedItem = kinds.Items.Cast(Of Object).First(Function(i) i.ToString() = "Retired")
+                        CType(Gui.Member(dialog, "rbExists"), RadioButton).Checked = True
+                        Gui.Click(dialog, "btnSave")
+                    End Sub)
+                Assert.Contains("<Query Connection=""db"" Exists=""True"" Template=""tpl""><ByKind><Parameter Name=""Kind"" Value=""R""", Gui.Saved(form))
             End Using
         End Sub)
     End Sub

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Names one rule-template XML file by its name and path. The file is parsed only when a rule
-''' is first looked up through the indexer or when Load is called.
+''' is first looked up through the indexer or RuleTemplates, or when Load is called.
 ''' </summary>
 Public Class Template
     Implements System.Xml.IHasXmlNode
@@ -84,6 +84,9 @@ Public Class Template
 
     Public ReadOnly Property RuleTemplates() As IEnumerable(Of TemplateQuery)
         Get
+            If Not _loaded Then
+                Load()
+            End If
             Return _rule_templates
         End Get
     End Property
