@@ -67,8 +67,15 @@ Public Class JobTests
                     End Sub)
                 Assert.Equal("Goods", Tree(form).Nodes(1).Text)
                 Tree(form).SelectedNode = Tree(form).Nodes(1)
+                Gui.WithDialog(Of FlatFileChecker.FileForm)(Sub() Gui.Click(form, "mFileCopy"),
+                    Sub(dialog)
+                        CType(Gui.Member(dialog, "txtAlias"), TextBox).Text = "GoodsCopy"
+                        Gui.Click(dialog, "btnSave")
+                    End Sub)
+                Assert.Equal({"Sku", "Price"}, Tree(form).Nodes(2).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+                Tree(form).SelectedNode = Tree(form).Nodes(1)
                 Gui.Answer("Yes", Sub() Gui.Click(form, "mFileDelete"))
-                Assert.Equal({"Orders"}, Tree(form).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+                Assert.Equal({"Orders", "GoodsCopy"}, Tree(form).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
             End Using
         End Sub)
     End Sub
@@ -90,6 +97,12 @@ Public Class JobTests
                         CType(Gui.Member(dialog, "txtExpression"), TextBox).Text = "CInt(Field(""Qty"")) * 2"
                         Gui.Click(dialog, "btnOK")
                     End Sub)
+                Tree(form).SelectedNode = Tree(form).Nodes(0).Nodes(0)
+                Gui.WithDialog(Of FlatFileChecker.ColumnForm)(Sub() Gui.Click(form, "mColumnEdit"),
+                    Sub(dialog)
+                        CType(Gui.Member(dialog, "txtName"), TextBox).Text = "Code"
+                        Gui.Click(dialog, "btnOK")
+                    End Sub)
                 Tree(form).SelectedNode = Tree(form).Nodes(0).Nodes(1)
                 Gui.Click(form, "mColumnCopy")
                 Tree(form).SelectedNode = Tree(form).Nodes(0)
@@ -99,6 +112,7 @@ Public Class JobTests
                         Gui.Click(dialog, "btnOK")
                     End Sub)
                 Dim xml As String = Gui.Saved(form)
+                Assert.Contains("<Column Name=""Code"">", xml)
                 Assert.Contains("<Column Name=""Price"" Required=""True"" />", xml)
                 Assert.Contains("<Column Name=""Qty2""><Value Condition=""&gt;"" Value=""0"" /></Column>", xml)
                 Assert.Contains("<Expressions><Expression Name=""Double"" VB=""CInt(Field(&quot;Qty&quot;)) * 2"" /></Expressions>", xml)
@@ -202,6 +216,12 @@ Public Class JobTests
                         Grid(dialog, "MinQty", "5")
                         Gui.Click(dialog, "btnOK")
                     End Sub)
+                Gui.WithDialog(Of Form)(Sub() Gui.Click(form, "DefaultPathToolStripMenuItem"),
+                    Sub(dialog)
+                        Dim box As TextBox = dialog.Controls.OfType(Of TextBox)().First()
+                        box.Text = "data\"
+                        dialog.AcceptButton.PerformClick()
+                    End Sub)
                 Gui.WithDialog(Of FlatFileChecker.ThesaurusesForm)(Sub() Gui.Click(form, "menySynonyms"),
                     Sub(dialog)
                         Grid(dialog, "colors", "colors.txt", ",")
@@ -209,7 +229,7 @@ Public Class JobTests
                     End Sub)
                 Dim xml As String = Gui.Saved(form)
                 Assert.Contains("<Link PrimaryKey=""Sku"" ForeignKey=""Id"" Lookup=""Items"" DataFile=""Orders"" CaseSensitive=""False""><Enforce /></Link>", xml)
-                Assert.Contains("ErrorLog=""data.log"" ExecutionLog=""exec.log""", xml)
+                Assert.Contains("Path=""data\"" ErrorLog=""data.log"" ExecutionLog=""exec.log""", xml)
                 Assert.Contains("<Constant Name=""MinQty"" Value=""5"" />", xml)
                 Assert.Contains("<Synonym Name=""colors"" File=""colors.txt"" Delimiter="","" />", xml)
             End Using
