@@ -460,4 +460,31 @@ Public Class JobTests
         End Sub)
     End Sub
 
+    <Fact>
+    Public Sub UniqueRuleGetsAMergeAction()
+        Gui.Run(Sub()
+            Using form As FlatFileChecker.MainForm = Gui.Open(Orders(), "orders.xml")
+                Dim rules As Object = Gui.SelectColumn(form, 0, 0)
+                Gui.SelectRule(rules)
+                Gui.Click(rules, "menuContainerAddUnique")
+                Gui.SelectRule(rules, 1)
+                Gui.WithDialog(Of FlatFileChecker.UniqueRuleForm)(Sub() Gui.Call(rules, "treeChecks_NodeMouseDoubleClick", Nothing, Nothing),
+                    Sub(dialog)
+                        CType(Gui.Member(dialog, "rbSingleColumn"), RadioButton).Checked = True
+                        CType(Gui.Member(dialog, "cmbAction"), ComboBox).SelectedItem = "Merge"
+                        Gui.WithDialog(Of FlatFileChecker.MergeActionForm)(Sub() Gui.Click(dialog, "btnActionDetails"),
+                            Sub(merge)
+                                Choose(merge, "cmbDestinationColumn", "Qty")
+                                Choose(merge, "cmbSourceColumn", "Qty")
+                                CType(Gui.Member(merge, "txtJoinWith"), TextBox).Text = ";"
+                                Gui.Click(merge, "btnOK")
+                            End Sub)
+                        Gui.Click(dialog, "btnOK")
+                    End Sub)
+                Dim xml As String = Gui.Saved(form)
+                Assert.Contains("<Unique><Action><Merge><Concatenate><Column Name=""Qty"" /><SourceColumn Name=""Qty"" />", xml)
+            End Using
+        End Sub)
+    End Sub
+
 End Class
