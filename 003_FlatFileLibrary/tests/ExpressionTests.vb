@@ -27,7 +27,7 @@ Public Class ExpressionTests
     Public Sub ExpressionRuleReadsFields()
         Dim run As New SchemaRun("schema.xml", SchemaRun.Xml(
             "<File Alias=""Orders"" Name=""orders.csv"" HasHeader=""True"" Delimiter="",""><Columns>" &
-            "<Column Name=""Price""/><Column Name=""Qty""><Expression VB=""CDbl(Field(&quot;Price&quot;)) * CInt(Field(&quot;Qty&quot;))"" Condition=""&lt;"" Value=""100"" Type=""Number""/></Column>" &
+            "<Column Name=""Price""/><Column Name=""Qty""><Expression VB=""Val(Format(CDbl(Field(&quot;Price&quot;)) * CInt(Field(&quot;Qty&quot;)), &quot;0&quot;))"" Condition=""&lt;"" Value=""100"" Type=""Number"" Format=""0""/></Column>" &
             "</Columns></File>"), "orders.csv", Orders)
         Assert.Equal({"Orders.Qty=5"}, run.Run().Errors)
     End Sub

@@ -234,11 +234,27 @@ Public Class Evaluator
         Return Array.ConvertAll(args, Function(a) a())
     End Function
 
+    ''' <summary>Whether a member can be called with that many arguments, so that a property
+    ''' such as a rule's Format does not hide the runtime's Format(value, style).</summary>
+    Private Shared Function Takes(ByVal member As MemberInfo, ByVal count As Integer) As Boolean
+        Dim parameters As ParameterInfo()
+        If TypeOf member Is MethodInfo Then
+            parameters = CType(member, MethodInfo).GetParameters()
+        ElseIf TypeOf member Is PropertyInfo Then
+            parameters = CType(member, PropertyInfo).GetIndexParameters()
+        Else
+            Return count = 0
+        End If
+        If parameters.Length > 0 AndAlso parameters(parameters.Length - 1).IsDefined(GetType(ParamArrayAttribute), False) Then Return True
+        Return count <= parameters.Length AndAlso count >= parameters.Count(Function(p) Not p.IsOptional)
+    End Function
+
     Private Function CallName(ByVal name As String, ByVal args As Object()) As Object
         Dim flags As BindingFlags = BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.FlattenHierarchy
         If Not _caseSensitive Then flags = flags Or BindingFlags.IgnoreCase
         For Each environment As Object In _environments
-            Dim members As MemberInfo() = environment.GetType().GetMember(name, MemberTypes.Method Or MemberTypes.Property Or MemberTypes.Field, flags)
+            Dim members As MemberInfo() = Array.FindAll(environment.GetType().GetMember(name, MemberTypes.Method Or MemberTypes.Property Or MemberTypes.Field, flags),
+                                                        Function(m) Takes(m, args.Length))
             If members.Length > 0 Then
                 Return NewLateBinding.LateGet(environment, Nothing, members(0).Name, args, Nothing, Nothing, Nothing)
             End If
