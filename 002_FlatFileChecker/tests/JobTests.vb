@@ -250,13 +250,23 @@ Public Class JobTests
                         Gui.Call(dialog, "grdDataPreview_CellBeginEdit", grid, New DataGridViewCellCancelEventArgs(qty, 0))
                         grid.Rows(0).Cells(qty).Value = "7"
                         Gui.Call(dialog, "grdDataPreview_CellEndEdit", grid, New DataGridViewCellEventArgs(qty, 0))
-                        grid.ClearSelection()
-                        grid.Rows(1).Selected = True
-                        Gui.Click(dialog, "menuGridViewClickDelete")
+                        ' Rows 2 and 3 are deleted, then row 3 is restored.
+                        For Each rows As Integer() In {New Integer() {1, 2}, New Integer() {2}}
+                            grid.ClearSelection()
+                            For Each r As Integer In rows
+                                grid.Rows(r).Selected = True
+                            Next
+                            Gui.Click(dialog, If(rows.Length = 2, "menuGridViewClickDelete", "menuGridViewClickUnDelete"))
+                        Next
                         Gui.Click(dialog, "btnApplyCorrections")
+                        ' The Id column is deleted from its header's menu.
+                        Dim id As Integer = grid.Columns.Cast(Of DataGridViewColumn).First(Function(c) c.HeaderText = "Id").Index
+                        Gui.Call(dialog, "grdDataPreview_ColumnHeaderMouseClick", grid, New DataGridViewCellMouseEventArgs(id, -1, 0, 0, New MouseEventArgs(MouseButtons.Right, 1, 0, 0, 0)))
+                        Gui.Click(dialog, "menuColumnHeaderDelete")
                         dialog.Close()
                     End Sub)
                 Assert.Equal("Id,Qty" & vbLf & "1,7" & vbLf & "3,5" & vbLf, File.ReadAllText(Path.Combine(folder, "orders.csv")).Replace(vbCrLf, vbLf))
+                Assert.DoesNotContain("<Column Name=""Id""", Gui.Saved(form))
             End Using
         End Sub)
     End Sub
@@ -483,6 +493,28 @@ Public Class JobTests
                     End Sub)
                 Dim xml As String = Gui.Saved(form)
                 Assert.Contains("<Unique><Action><Merge><Concatenate><Column Name=""Qty"" /><SourceColumn Name=""Qty"" />", xml)
+            End Using
+        End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub RunningChecksAreStopped()
+        Gui.Run(Sub()
+            Dim data As New Text.StringBuilder("Id,Qty" & vbLf)
+            For i As Integer = 1 To 20000
+                data.Append(i).Append(",1").Append(vbLf)
+            Next
+            Dim folder As String = Gui.Folder("orders.xml", MainFormTests.Schema, "orders.csv", data.ToString())
+            Using form As FlatFileChecker.MainForm = Gui.Open(folder, "orders.xml")
+                Gui.Click(form, "btnRunChecks")
+                Gui.Click(form, "btnStopCheck")
+                Dim status As ToolStripItem = CType(Gui.Member(form, "lblStatus"), ToolStripItem)
+                Dim until As Date = Now.AddSeconds(60)
+                While status.Text = "PROCESSING:" AndAlso Now < until
+                    Application.DoEvents()
+                End While
+                Assert.Equal("ERRORED", status.Text)
+                Assert.Contains("interupted", CType(Gui.Member(form, "txtErrMessage"), TextBox).Text)
             End Using
         End Sub)
     End Sub
