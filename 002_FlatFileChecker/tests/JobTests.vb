@@ -519,4 +519,31 @@ Public Class JobTests
         End Sub)
     End Sub
 
+    <Fact>
+    Public Sub SchemaIsSavedUnderANewNameAndOpenedFromTheOpenDialog()
+        Gui.Run(Sub()
+            Dim folder As String = Orders()
+            Dim copy As String = Path.Combine(folder, "copy.xml")
+            Using form As FlatFileChecker.MainForm = Gui.Open(folder, "orders.xml")
+                Gui.WithDialog(Of Form)(Sub() Gui.Click(form, "SaveAsToolStripMenuItem"), Sub(dialog) FileDialog(dialog, copy))
+                Assert.True(File.Exists(copy))
+                Gui.Click(form, "CloseToolStripMenuItem")
+                Gui.WithDialog(Of Form)(Sub() Gui.Click(form, "OpenDefinitionToolStripMenuItem"), Sub(dialog) FileDialog(dialog, copy))
+                Assert.Equal("Orders", Tree(form).Nodes(0).Text)
+                Assert.Equal(copy, Gui.Schema(form).SchemaPath)
+            End Using
+        End Sub)
+    End Sub
+
+    ''' <summary>Types a file name into the file dialog and accepts it.</summary>
+    Private Shared Sub FileDialog(ByVal dialog As Form, ByVal file As String)
+        Dim name As Control = AllControls(dialog).First(Function(c) TypeOf c Is ComboBox AndAlso c.Visible AndAlso CType(c, ComboBox).DropDownStyle = ComboBoxStyle.DropDown)
+        name.Text = file
+        dialog.AcceptButton.PerformClick()
+    End Sub
+
+    Private Shared Function AllControls(ByVal parent As Control) As IEnumerable(Of Control)
+        Return parent.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(AllControls(c)))
+    End Function
+
 End Class
