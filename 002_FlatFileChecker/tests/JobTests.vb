@@ -546,4 +546,23 @@ Public Class JobTests
         Return parent.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(AllControls(c)))
     End Function
 
+    <Fact>
+    Public Sub RuleIsDraggedIntoAGroup()
+        Gui.Run(Sub()
+            Using form As FlatFileChecker.MainForm = Gui.Open(Orders(), "orders.xml")
+                Dim rules As Object = Gui.SelectColumn(form, 0, 1)
+                Gui.SelectRule(rules)
+                Gui.Click(rules, "ORToolStripMenuItem")
+                Dim tree As TreeView = CType(Gui.Member(rules, "treeChecks"), TreeView)
+                tree.ExpandAll()
+                Application.DoEvents()
+                Dim rule As TreeNode = tree.Nodes(0).Nodes.Cast(Of FlatFileChecker.RuleTreeNode).First(Function(n) TypeOf n.Check Is FlatFileLibrary.ValueCompareChecker)
+                Dim group As TreeNode = tree.Nodes(0).Nodes.Cast(Of FlatFileChecker.RuleTreeNode).First(Function(n) TypeOf n.Check Is FlatFileLibrary.OrChecksCollection)
+                Dim target As Drawing.Point = tree.PointToScreen(New Drawing.Point(group.Bounds.X + 2, group.Bounds.Y + 2))
+                Gui.Call(rules, "treeChecks_DragDrop", tree, New DragEventArgs(New DataObject(rule), 0, target.X, target.Y, DragDropEffects.Move, DragDropEffects.Move))
+                Assert.Contains("<Column Name=""Qty""><Or><Value Column=""Qty"" Condition=""&gt;"" Value=""0"" /></Or></Column>", Gui.Saved(form))
+            End Using
+        End Sub)
+    End Sub
+
 End Class
