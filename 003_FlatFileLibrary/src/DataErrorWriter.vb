@@ -29,12 +29,17 @@ Public MustInherit Class DataErrorWriter
     Public Shared Function Create(ByVal fileName As String, ByVal schema As FlatFileSchema) As IDataErrorWriter
         ' Chosen by the last four characters, ignoring case. "report.html" and "report.htm" give
         ' HTML, and any other name gives text.
-        Dim extension As String = Right(fileName, 4).ToUpper
-        If extension = "HTML" OrElse extension = ".HTM" Then
+        If IsHtml(fileName) Then
             Return New HtmlDataErrorWriter(fileName, schema)
         Else
             Return New TextDataErrorWriter(fileName, schema)
         End If
+    End Function
+
+    ''' <summary>A log file is HTML when its name ends in .htm or .html, in any case.</summary>
+    Friend Shared Function IsHtml(ByVal fileName As String) As Boolean
+        Dim extension As String = Right(fileName, 4).ToUpper
+        Return extension = "HTML" OrElse extension = ".HTM"
     End Function
 
     Public Sub WriteAll() Implements IDataErrorWriter.WriteAll

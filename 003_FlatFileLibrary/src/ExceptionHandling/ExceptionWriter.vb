@@ -12,9 +12,8 @@ Public Class ExceptionWriter
     Private _sw As IO.StreamWriter
 
     Public Sub New(ByVal fileName As String, ByVal process As IProcess)
-        Dim extension As String = Right(fileName, 4).ToUpper
         Dim title As String = "Execution Errors (" & process.StartTime.ToString(CultureInfo.CurrentCulture) & ") - " & process.Name
-        If extension = "HTML" OrElse extension = ".HTM" Then
+        If DataErrorWriter.IsHtml(fileName) Then
             _html = New HtmlWriter(fileName)
             _html.StartHtml()
             _html.WriteCss()
