@@ -170,16 +170,16 @@ Public Class ValueCompareChecker : Inherits CompareChecker
         End If
     End Sub
     ''' <summary>
-    ''' The rule is evaluated on the same file when no evaluation path was chosen during
-    ''' construction.
-    ''' </summary>
-    ''' <summary>
     ''' Row evaluator in use: EvaluateSameFile or EvaluateOtherFile.
     ''' </summary>
     Private EvaluateRow As Func(Of Integer, Boolean)
     Private _link As DataLink
     Private _my_column_index As Integer = -1
 
+    ''' <summary>
+    ''' The rule is evaluated on the same file when no evaluation path was chosen during
+    ''' construction.
+    ''' </summary>
     Public Overrides Function Evaluate(ByVal row As Integer) As Boolean
         If EvaluateRow Is Nothing Then
             EvaluateRow = AddressOf EvaluateSameFile

@@ -71,8 +71,7 @@ Public Module Program
         End If
         Dim service As New GeoService(args(0), Integer.Parse(args(1)))
         service.Start()
-        Console.WriteLine("Geocoding stand-in on http://127.0.0.1:" & args(1) & "/ - press Enter to stop.")
-        Console.ReadLine()
-        service.Stop()
+        Console.WriteLine("Geocoding stand-in on http://127.0.0.1:" & args(1) & "/ - serving until it is ended.")
+        Thread.Sleep(Timeout.Infinite)
     End Sub
 End Module
