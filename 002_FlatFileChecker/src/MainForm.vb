@@ -284,6 +284,7 @@ L0:
     End Sub
 
     Private Sub _dataset_ColumnValidating(ByVal sender As Object, ByVal e As System.EventArgs) Handles _schema.ColumnValidating
+        If Me.InvokeRequired Then Me.Invoke(New EventHandler(AddressOf _dataset_ColumnValidating), New Object() {sender, e}) : Exit Sub
         Dim col As DataColumn = CType(sender, DataColumn)
         LblFileInProcess.Text = CType(col, TableColumn).FullName
         Me._current_check_index = 1

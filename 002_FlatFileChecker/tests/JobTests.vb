@@ -125,6 +125,10 @@ Public Class JobTests
         Gui.Run(Sub()
             Dim folder As String = Orders()
             Using form As FlatFileChecker.MainForm = Gui.Open(folder, "orders.xml")
+                ' The status names each field as its rule starts, and the bar counts the rules done.
+                Dim progress As New List(Of String)
+                Dim bar As ToolStripProgressBar = CType(Gui.Member(form, "stChecksProgressBar"), ToolStripProgressBar)
+                AddHandler CType(Gui.Member(form, "LblFileInProcess"), ToolStripItem).TextChanged, Sub(sender, e) progress.Add(CType(sender, ToolStripItem).Text & "@" & bar.Value)
                 Gui.Click(form, "btnRunChecks")
                 Dim status As Object = Gui.Member(form, "lblStatus")
                 Dim until As Date = Now.AddSeconds(30)
@@ -132,6 +136,7 @@ Public Class JobTests
                     Application.DoEvents()
                 End While
                 Assert.Equal("VALIDATION COMPLETE", CType(status, ToolStripItem).Text)
+                Assert.Equal({"Orders.Id@0", "Orders.Qty@1"}, progress.Where(Function(p) p.StartsWith("Orders.")))
                 Dim rows As Integer = -1
                 Gui.WithDialog(Of FlatFileChecker.FormDataErrors)(Sub() Gui.Click(form, "btnErrorLog"),
                     Sub(dialog)

@@ -123,7 +123,7 @@ Public Class DateCondition
 		End Get
 		Set(ByVal Value As String)
 			' A blank value leaves val1 as it was. Result decides blanks before comparing,
-			' except for = and !=.
+			' except for = and !=, which look at IsEmptyValue themselves.
 			IsEmptyValue = String.IsNullOrEmpty(Value)
 			'try one date
 			If IsEmptyValue Then Exit Property
@@ -178,11 +178,12 @@ Public Class DateCondition
 	''' <returns></returns>
 	''' <remarks></remarks>
 	Protected Overrides Function EvaluateEquals() As Boolean
-		Return (Date.Compare(val1, val2) = 0)
+		' A blank field equals no date: val1 still holds the last date set.
+		Return Not IsEmptyValue AndAlso (Date.Compare(val1, val2) = 0)
 	End Function
 
 	Protected Overrides Function EvaluateNotEquals() As Boolean
-		Return (Date.Compare(val1, val2) <> 0)
+		Return IsEmptyValue OrElse (Date.Compare(val1, val2) <> 0)
 	End Function
 
 	''' <summary>

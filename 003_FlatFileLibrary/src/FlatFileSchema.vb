@@ -733,6 +733,7 @@ Public Class FlatFileSchema
         Document.AppendChild(root)
         ' Add fileset Path 
 
+        If Not String.IsNullOrEmpty(_schema_name) Then CustomGeneralFunctions.XmlNodeAppendAttribute(root, "Name", _schema_name)
         If HasPath Then CustomGeneralFunctions.XmlNodeAppendAttribute(root, "Path", Path)
         CustomGeneralFunctions.XmlNodeAppendAttribute(root, "ErrorLog", _error_log_path)
         CustomGeneralFunctions.XmlNodeAppendAttribute(root, "ExecutionLog", _execution_log_path)
@@ -814,16 +815,16 @@ Public Class FlatFileSchema
         ' Cleared at the start so ExecutionErrorText reports only this run.
         _exception_message = Nothing
 
-        ' The execution log path is resolved before the Try so the exception writer in the
-        ' Catch can use it.
-        fullPath = GetFullPath(_execution_log_path)
+        ' The handle returned by the public RunChecks serves both as the stop request
+        ' passed to every source and as the completion signal set in OnSchemaValidated.
+        _stopProcess = CType(wait, AutoResetEvent)
         Try
+            ' The execution log path is resolved first, so the exception writer in the Catch
+            ' can use it; a path that cannot be resolved leaves it Nothing and nothing is written.
+            fullPath = GetFullPath(_execution_log_path)
             For Each Thesaurus As Thesaurus In _synonyms
                 Thesaurus.Load()
             Next
-            ' The handle returned by the public RunChecks serves both as the stop request
-            ' passed to every source and as the completion signal set in OnSchemaValidated.
-            _stopProcess = CType(wait, AutoResetEvent)
             ' The start time is taken after the thesauri are loaded, so ExecutionTime covers
             ' only the source checks and error logging.
             _exec_start = Now
@@ -848,6 +849,8 @@ Public Class FlatFileSchema
             _exception_message = ex.Message
             result = False
             My.Application.Log.WriteException(ex, System.Diagnostics.TraceEventType.Error, "Failed to validate sources in schema " & Name)
+            ' Each thread has its own log writer on the same file: it lets the file go for the next.
+            My.Application.Log.DefaultFileLogWriter.Close()
             ExceptionWriter.WriteException(ex, fullPath, Me)
         Finally
             ' Let's close all open DB connections 

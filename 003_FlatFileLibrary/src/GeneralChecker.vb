@@ -206,7 +206,7 @@ Partial Public MustInherit Class GeneralChecker
                         action = _action
                         _column.Table.AddError(_column, i + 1, action, Me.Column(i), Me)
                     End If
-                Catch ex As System.FormatException
+                Catch ex As Exception When TypeOf ex Is System.FormatException OrElse TypeOf ex Is DetailsConditionException
                     errCount += 1
                     action = _action
                     Trace.WriteLineIf(GlobalErr.DefaultSwitch.TraceInfo, "Format of the value in line " & (i + 1) & " off column " & _column.FullName & " is wrong.", "Info")
@@ -447,9 +447,9 @@ Partial Public MustInherit Class GeneralChecker
     End Sub
 
     Public Function CompareTo(ByVal obj As Object) As Integer Implements System.IComparable.CompareTo
-        ' Only this rule's own type is looked at; obj is ignored.
-        If Me.Type = DataRuleType.Unique Then Return 1
-        Return -1
+        ' Unique rules run last; the order among the others does not matter.
+        Dim other As IDataRule = TryCast(obj, IDataRule)
+        Return (Me.Type = DataRuleType.Unique).CompareTo(other IsNot Nothing AndAlso other.Type = DataRuleType.Unique)
     End Function
 
     Public Overrides Function GetHashCode() As Integer

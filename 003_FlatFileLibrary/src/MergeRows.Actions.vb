@@ -305,7 +305,7 @@ Public Class MergeProcessor
     Private Function Concatenate(ByVal master As DuplicateRecordsCollection) As String
         Dim re As String = ""
 
-        If String.IsNullOrEmpty(Me.StartWith(master.MasterRow)) = False Then
+        If Me._start_with IsNot Nothing AndAlso String.IsNullOrEmpty(Me.StartWith(master.MasterRow)) = False Then
             re = Me._start_with.Text
         End If
 
@@ -324,8 +324,8 @@ Public Class MergeProcessor
         Next
 
         ' A space always separates the joined values from the end value, so an empty end value
-        ' still leaves a trailing space.
-        re = String.Concat(re, " ", Me._end_with(master.MasterRow))
+        ' still leaves a trailing space. Without EndWith nothing is added.
+        If Me._end_with IsNot Nothing Then re = String.Concat(re, " ", Me._end_with(master.MasterRow))
 
         Return re
     End Function
@@ -404,14 +404,13 @@ Public Class MergeProcessor
 #End Region
 
     ''' <summary>
-    ''' StartWith and EndWith are initiated without a Nothing check, so both must be present
-    ''' before this runs.
+    ''' StartWith and EndWith are optional and initiated only when present.
     ''' </summary>
     Public Sub Initiate()
 
         Me._column.Initiate()
-        Me._start_with.Initiate()
-        Me._end_with.Initiate()
+        If Me._start_with IsNot Nothing Then Me._start_with.Initiate()
+        If Me._end_with IsNot Nothing Then Me._end_with.Initiate()
         Me._source_column.Initiate()
 
     End Sub

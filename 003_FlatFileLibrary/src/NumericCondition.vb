@@ -146,7 +146,8 @@ Public Class NumericCondition
 
 #Region "Calculations"
 	Protected Overrides Function EvaluateEquals() As Boolean
-		Return (Decimal.Compare(Me.val1, Me.val2) = 0)
+		' A blank field equals no number: val1 still holds the last number set.
+		Return Not IsEmptyValue AndAlso (Decimal.Compare(Me.val1, Me.val2) = 0)
 	End Function
 
 	Protected Overrides Function EvaluateGreater() As Boolean

@@ -180,8 +180,6 @@ Public MustInherit Class QueryChecker
 
     Public Overloads Overrides Sub RunChecks(ByVal wait As System.Threading.AutoResetEvent)
         MyBase.RunChecks(wait)
-
-        Evaluate()
     End Sub
 
     Public Overrides Function Evaluate(ByVal row As Integer) As Boolean

@@ -19,10 +19,11 @@ Public Class ReplaceRow
 
     ''' <summary>
     ''' The data source builds the replaced line from the line and row, and the replacement text
-    ''' is not passed in.
+    ''' is not passed in. Nothing, for a merged duplicate, writes no line.
     ''' </summary>
     Friend Overrides Sub WriteToValid(ByVal stream As DataSources.RecordSaver, ByVal line As String, ByVal row As Integer)
-        stream.SaveLine(Me.Column.DataSource.ReplaceLine(line, row))
+        Dim replaced As String = Me.Column.DataSource.ReplaceLine(line, row)
+        If replaced IsNot Nothing Then stream.SaveLine(replaced)
     End Sub
 
     Public Overrides Function Type() As EnumActionType

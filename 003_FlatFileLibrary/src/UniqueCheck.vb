@@ -239,9 +239,9 @@ Public Class UniqueChecker
         Return False
     End Function
     Protected Sub AddDuplicate(ByVal master As Integer, ByVal duplicate As Integer)
-        ' The action is added to the master only once. The check must come before AddDuplicateRow,
-        ' which makes the row a master.
-        If Not IsMasterRecord(master) Then Column.DataSource.AddAction(Action, master)
+        ' Only Merge and DupesReport work on the master, and their action is added to it only once.
+        ' The check must come before AddDuplicateRow, which makes the row a master.
+        If Not IsMasterRecord(master) AndAlso (TypeOf Action Is MergeRows OrElse TypeOf Action Is DuplicatesReport) Then Column.DataSource.AddAction(Action, master)
         AddDuplicateRow(master, duplicate)
     End Sub
 

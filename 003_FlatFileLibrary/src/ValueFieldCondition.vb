@@ -70,10 +70,13 @@ Public Class ValueFieldCondition
     End Sub
 
     Public Sub New(ByVal definition As IXPathNavigable, ByVal template As TemplateField, ByVal owner As QueryChecker)
-        ' Owner and Template are set only after the XML constructor has run.
+        ' Owner and Template are set only after the XML constructor has run. The Parameter's Name
+        ' is the template field's Attribute, so name and type come from the template field.
         Me.New(definition)
         Me.Owner = owner
         Me.Template = template
+        Name = template.Name
+        FieldType = template.Type
     End Sub
 
     Public Sub New(ByVal definition As IXPathNavigable, ByVal owner As QueryChecker)

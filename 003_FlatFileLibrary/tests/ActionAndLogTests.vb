@@ -29,6 +29,39 @@ Public Class ActionAndLogTests
     End Sub
 
     <Fact>
+    Public Sub DuplicatesAfterTheFirstAreActedOnAndMergedRowsLeaveTheValidFile()
+        Dim run As New SchemaRun("schema.xml", SchemaRun.Xml(
+            "<File Alias=""U"" Name=""u.csv"" HasHeader=""True"" Delimiter="","" SaveTo=""u-valid.csv""><Columns>" &
+            "<Column Name=""V""><Unique><Action><Delete/></Action></Unique></Column></Columns></File>" &
+            "<File Alias=""M"" Name=""m.csv"" HasHeader=""True"" Delimiter="","" SaveTo=""m-valid.csv""><Columns>" &
+            "<Column Name=""Id""><Unique><Action><Merge><Concatenate Column=""Note""><SourceColumn Name=""Note""/><JoinWith>;</JoinWith></Concatenate></Merge></Action></Unique></Column>" &
+            "<Column Name=""Note""/><Column Name=""Q""><Value Column=""Q"" Condition=""&gt;"" Value=""0""><Action><Replace Value=""1""/></Action></Value></Column></Columns></File>" &
+            "<File Alias=""N"" Name=""n.csv"" HasHeader=""True"" Delimiter="","" SaveTo=""n-valid.csv""><Columns><Column Name=""X""/></Columns></File>"),
+            "u.csv", "V" & vbLf & "A1" & vbLf & "B2" & vbLf & "A1" & vbLf & "C3" & vbLf & "B2" & vbLf & "A1" & vbLf,
+            "m.csv", "Id,Note,Q" & vbLf & "1,a,0" & vbLf & "2,b,5" & vbLf & "1,c,0" & vbLf,
+            "n.csv", "X" & vbLf & "7" & vbLf)
+        run.Run()
+        Assert.Equal("V" & vbLf & "A1" & vbLf & "B2" & vbLf & "C3" & vbLf, run.Text("u-valid.csv").Replace(vbCrLf, vbLf))
+        Assert.Equal("Id,Note,Q" & vbLf & "1,a;c,1" & vbLf & "2,b,5" & vbLf, run.Text("m-valid.csv").Replace(vbCrLf, vbLf))
+        Assert.Equal("X" & vbLf & "7" & vbLf, run.Text("n-valid.csv"))
+    End Sub
+
+    <Fact>
+    Public Sub EditedRuleKeepsItsActionAndTheSavedSchemaItsName()
+        Dim run As New SchemaRun("schema.xml", SchemaRun.Xml(
+            "<File Alias=""O"" Name=""o.csv"" HasHeader=""True"" Delimiter="",""><Columns><Column Name=""Qty"">" &
+            "<Expression VB=""CInt(Field(&quot;Qty&quot;))"" Condition=""&gt;"" Value=""0"" Type=""Number""><Action><Move Path=""moved.csv""/></Action></Expression>" &
+            "</Column></Columns></File>"))
+        Dim column As DataSources.DataColumn = run.Load().Schema.DataSources.First().Column("Qty")
+        Dim rule As IDataRule = column.Checks.First()
+        ' As the window program's expression form gives back the edited rule.
+        column.ReplaceDataRule(rule, New VBExpressionChecker("CInt(Field(""Qty""))", EnumOperator.Greater, "1", rule.Parent, column))
+        Dim saved As String = run.Schema.GetNode().OuterXml
+        Assert.Contains("<ValidationSchema Name=""Test""", saved)
+        Assert.Contains("Value=""1"" Type=""String""><Action><Move Path=""moved.csv"" /></Action>", saved)
+    End Sub
+
+    <Fact>
     Public Sub DataErrorLogIsHtmlOrTextByItsExtension()
         Dim rules As String = "<File Alias=""O"" Name=""o.csv"" HasHeader=""True"" Delimiter="",""><Columns>" &
             "<Column Name=""Qty""><Value Column=""Qty"" Condition=""&gt;"" Value=""0""/></Column></Columns></File>"
@@ -48,6 +81,31 @@ Public Class ActionAndLogTests
         Assert.False(run.Result)
         Assert.Contains("missing.csv", run.Schema.ExecutionErrorText)
         Assert.Contains(run.Schema.ExecutionErrorText, run.Text("execution.txt"))
+    End Sub
+
+    <Fact>
+    Public Sub SchemaMistakesAndFailingRunsOnOtherThreadsEndAsExecutionErrors()
+        Dim file As String = "<File Alias=""O"" Name=""o.csv"" HasHeader=""True"" Delimiter="",""><Columns><Column Name=""Qty""/></Columns></File>"
+        Dim run As New SchemaRun("constant.xml", SchemaRun.Xml(file, "ErrorLog=""errors.txt"" ExecutionLog=""[Constant(&quot;Missing&quot;)].txt"""),
+            "thesaurus.xml", SchemaRun.Xml(file & "<Synonyms><Synonym Name=""colors"" File=""none.txt"" Delimiter="",""/></Synonyms>"), "o.csv", "Qty" & vbLf & "1" & vbLf)
+        Assert.False(run.Run("constant.xml").Result)
+        run.Schema = Nothing
+        Assert.False(run.Run("thesaurus.xml").Result)
+        Assert.NotEmpty(run.Schema.ExecutionErrorText)
+        ' The window program runs each check on a thread of its own: every failing run writes the log.
+        Dim failure As Exception = Nothing
+        For i As Integer = 1 To 2
+            Dim worker As New Threading.Thread(Sub()
+                                                   Try
+                                                       run.Schema.GetType().GetMethod("RunChecks", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(run.Schema, {New Threading.AutoResetEvent(False)})
+                                                   Catch ex As Exception
+                                                       failure = ex
+                                                   End Try
+                                               End Sub)
+            worker.Start()
+            worker.Join()
+        Next
+        Assert.Null(failure)
     End Sub
 
     <Fact>

@@ -32,4 +32,14 @@ Public Class ExpressionTests
         Assert.Equal({"Orders.Qty=5"}, run.Run().Errors)
     End Sub
 
+    <Fact>
+    Public Sub ValueThatAnExpressionCannotConvertFailsItsRow()
+        Dim run As New SchemaRun("schema.xml", SchemaRun.Xml(
+            "<File Alias=""Orders"" Name=""orders.csv"" HasHeader=""True"" Delimiter="",""><Columns>" &
+            "<Column Name=""Price""><Expression VB=""CDbl(Field(&quot;Price&quot;))"" Condition=""&lt;"" Value=""50"" Type=""Number""/></Column><Column Name=""Qty""/></Columns>" &
+            "<Expressions><Expression Name=""Total"" VB=""CDbl(Field(&quot;Qty&quot;)) * 2""><Value Column=""Total"" Condition=""&lt;"" Value=""9""/></Expression></Expressions></File>"),
+            "orders.csv", "Id,Price,Qty" & vbLf & "1,x,2" & vbLf & "2,10,y" & vbLf & "3,60,5" & vbLf)
+        Assert.Equal({"Orders.Price=60", "Orders.Price=x", "Orders.Total=", "Orders.Total=10"}, run.Run().Errors.OrderBy(Function(s) s))
+    End Sub
+
 End Class

@@ -48,6 +48,17 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub BlankValuesAreJudgedAlikeOnEveryRowAmongManyRules()
+        ' Seventeen rules in one source: twelve Required on Hi, with the Compare, Value and Unique rules.
+        Dim columns As String = "<Column Name=""Hi"">" & String.Concat(Enumerable.Repeat("<Required/>", 12)) &
+            "<Compare Column=""Lo"" Condition=""&gt;=""/></Column><Column Name=""Lo""/>" &
+            "<Column Name=""N""><Value Column=""N"" Condition=""="" Value=""5""/><Unique/></Column>" &
+            "<Column Name=""D"" Format=""yyyy-MM-dd""><Value Column=""D"" Condition=""!="" Value=""2020-01-01""/></Column>"
+        Dim data As String = "Hi,Lo,N,D" & vbLf & "5,3,5,2020-01-01" & vbLf & "5,,," & vbLf & "2,4,4,2020-01-02" & vbLf & "7,1,," & vbLf
+        Assert.Equal({"T.D=2020-01-01", "T.Hi=2", "T.Hi=5", "T.N=", "T.N=", "T.N=4"}, Check(columns, data).OrderBy(Function(s) s))
+    End Sub
+
+    <Fact>
     Public Sub GroupsWhereClausesAndCalculatedColumns()
         Dim columns As String =
             "<Column Name=""Cust""/>" &
@@ -79,6 +90,20 @@ Public Class RuleTests
             "<Link DataFile=""O"" ForeignKey=""Cust"" Lookup=""C"" PrimaryKey=""Code""><Enforce/></Link>"),
             "o.csv", "Cust" & vbLf & "X" & vbLf & "Z" & vbLf & "Y" & vbLf, "c.csv", "Code" & vbLf & "X" & vbLf & "Y" & vbLf)
         Assert.Equal({"O.Cust=Z"}, run.Run().Errors)
+    End Sub
+
+    <Fact>
+    Public Sub WhereThroughALinkReadsEveryRowAndAMistypedKeyIsASchemaError()
+        Dim link As String = "<File Alias=""C"" Name=""c.csv"" HasHeader=""True"" Delimiter="","" Lookup=""True""><Columns><Column Name=""Code""/><Column Name=""Country""/></Columns></File>" &
+            "<Link DataFile=""O"" ForeignKey=""Cust"" Lookup=""C"" PrimaryKey=""Code""/>"
+        Dim run As New SchemaRun("schema.xml", SchemaRun.Xml(
+            "<File Alias=""O"" Name=""o.csv"" HasHeader=""True"" Delimiter="",""><Columns><Column Name=""Cust""/>" &
+            "<Column Name=""Qty""><Required><Where><Value Column=""C.Country"" Condition=""="" Value=""DE""/></Where></Required></Column></Columns></File>" & link),
+            "o.csv", "Cust,Qty" & vbLf & "C1," & vbLf & "," & vbLf & "C2," & vbLf & "C1," & vbLf, "c.csv", "Code,Country" & vbLf & "C1,DE" & vbLf & "C2,FR" & vbLf,
+            "bad.xml", SchemaRun.Xml("<File Alias=""O"" Name=""o.csv"" HasHeader=""True"" Delimiter="",""><Columns><Column Name=""Cust""/></Columns></File>" & link.Replace("ForeignKey=""Cust""", "ForeignKey=""Custt""")))
+        Assert.Equal({"O.Qty=", "O.Qty="}, run.Run().Errors)
+        Assert.Equal({1, 4}, run.Schema.DataSources.First().Errors.Select(Function(e) e.Row))
+        Assert.Throws(Of Xml.XmlException)(Sub() run.Load("bad.xml"))
     End Sub
 
 End Class

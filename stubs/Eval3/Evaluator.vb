@@ -209,7 +209,7 @@ Public Class Evaluator
             _pos += 1
             Dim target As Func(Of Object) = result
             Dim args As Func(Of Object)() = ParseArguments()
-            result = Function() NewLateBinding.LateGet(target(), Nothing, member, Evaluate(args), Nothing, Nothing, Nothing)
+            result = Function() Invoke(target(), Nothing, member, Evaluate(args))
         End While
         Return result
     End Function
@@ -249,6 +249,16 @@ Public Class Evaluator
         Return count <= parameters.Length AndAlso count >= parameters.Count(Function(p) Not p.IsOptional)
     End Function
 
+    ''' <summary>Calls a member as a reflection-calling evaluator does: what the member throws
+    ''' reaches the caller inside a TargetInvocationException.</summary>
+    Private Shared Function Invoke(ByVal target As Object, ByVal type As Type, ByVal name As String, ByVal args As Object()) As Object
+        Try
+            Return NewLateBinding.LateGet(target, type, name, args, Nothing, Nothing, Nothing)
+        Catch ex As Exception When Not TypeOf ex Is TargetInvocationException
+            Throw New TargetInvocationException(ex)
+        End Try
+    End Function
+
     Private Function CallName(ByVal name As String, ByVal args As Object()) As Object
         Dim flags As BindingFlags = BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.FlattenHierarchy
         If Not _caseSensitive Then flags = flags Or BindingFlags.IgnoreCase
@@ -256,16 +266,16 @@ Public Class Evaluator
             Dim members As MemberInfo() = Array.FindAll(environment.GetType().GetMember(name, MemberTypes.Method Or MemberTypes.Property Or MemberTypes.Field, flags),
                                                         Function(m) Takes(m, args.Length))
             If members.Length > 0 Then
-                Return NewLateBinding.LateGet(environment, Nothing, members(0).Name, args, Nothing, Nothing, Nothing)
+                Return Invoke(environment, Nothing, members(0).Name, args)
             End If
         Next
         If Casts.ContainsKey(name) Then
-            Return NewLateBinding.LateGet(Nothing, GetType(Conversions), Casts(name), args, Nothing, Nothing, Nothing)
+            Return Invoke(Nothing, GetType(Conversions), Casts(name), args)
         End If
         For Each runtime As Type In RuntimeModules
             Dim members As MemberInfo() = runtime.GetMember(name, MemberTypes.Method Or MemberTypes.Property, BindingFlags.Public Or BindingFlags.Static Or BindingFlags.IgnoreCase)
             If members.Length > 0 Then
-                Return NewLateBinding.LateGet(Nothing, runtime, members(0).Name, args, Nothing, Nothing, Nothing)
+                Return Invoke(Nothing, runtime, members(0).Name, args)
             End If
         Next
         Throw New ArgumentException("Unknown name in expression: " & name)

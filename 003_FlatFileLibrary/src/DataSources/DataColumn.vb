@@ -227,6 +227,13 @@ Public Class DataColumn
 
         End If
 
+        If newRule.Action Is Nothing AndAlso rule.Action IsNot Nothing Then
+
+            ' The row action is rebuilt from its XML as well, for the new rule.
+            newRule.Action = RowActionCreator.Create(CType(rule.Action, RowAction).GetNode(), newRule)
+
+        End If
+
         If TypeOf rule.Parent Is FlatFileLibrary.ChecksCollection Then
 
             CType(rule.Parent, ChecksCollection).Add(newRule)

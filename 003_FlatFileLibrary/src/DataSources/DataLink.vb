@@ -181,8 +181,8 @@ Namespace DataSources
                 rows = New List(Of Integer)
                 rows.Add(row)
 
-                ' Empty foreign values are not looked up and add no index entry. They count as not
-                ' found, so they fail when enforced.
+                ' Empty foreign values are not looked up: their index entry holds the row alone. They
+                ' count as not found, so they fail when enforced.
                 If Len(foreign_value) > 0 Then
                     lookup_row = 0
                     ' Scans the lookup linearly, so the cost is foreign rows times lookup rows.
@@ -199,8 +199,8 @@ Namespace DataSources
                         End If
                         lookup_row += 1
                     Next
-                    _index.Add(rows)
                 End If
+                _index.Add(rows)
 
                 ' An error needs Enforce on and, when there is a Where condition, that condition
                 ' true for this row. AddError gets the row 1-based.
@@ -233,8 +233,7 @@ Namespace DataSources
                 Return -1
             End If
 
-            ' Because empty rows have no entry, position row can hold a later row's entry; element
-            ' 0 guards against reading it.
+            ' Every row has its entry at its own position; element 0 is the row itself.
             If _index(row)(0) = row Then
                 If _index(row).Count > 1 Then
                     Return _index(row)(1)
@@ -378,10 +377,11 @@ Namespace DataSources
             Dim fk_name As String = nav.GetAttribute("ForeignKey", "")
 
             ' A NullReferenceException while resolving file or column names is rethrown as
-            ' XmlException with the cause attached.
+            ' XmlException with the cause attached. An unknown column name gives Nothing.
             Try
                 _fk = files(file_fk_name).Column(fk_name)
                 _pk = files(file_pk_name).Column(pk_name)
+                If _fk Is Nothing OrElse _pk Is Nothing Then Throw New NullReferenceException("Link column not found: " & If(_fk Is Nothing, fk_name, pk_name) & ".")
             Catch ex As NullReferenceException
                 Throw New XmlException("Wrong definition of the relational link. Check file and column names.", ex)
             End Try

@@ -316,10 +316,16 @@ Public MustInherit Class DataSource
 
         Dim rule As IDataRule
         ' AllColumns includes expression columns, so their checks run too. Excluded columns add no
-        ' checks.
+        ' checks. The schema relays the progress events of the columns and rules, joined once.
         For Each column As DataColumn In Me.AllColumns
             If Not column.Exclude Then
+                RemoveHandler column.Validating, AddressOf Schema.OnColumnValidating
+                AddHandler column.Validating, AddressOf Schema.OnColumnValidating
+                RemoveHandler column.Validated, AddressOf Schema.OnColumnValidated
+                AddHandler column.Validated, AddressOf Schema.OnColumnValidated
                 For Each rule In column.Checks
+                    RemoveHandler rule.Evaluated, AddressOf Schema.OnRuleEvaluated
+                    AddHandler rule.Evaluated, AddressOf Schema.OnRuleEvaluated
                     Me.AddCheckToSorted(rule)
                 Next
             End If
@@ -330,7 +336,9 @@ Public MustInherit Class DataSource
         ' raised by a rule becomes a ValidationTableException for this table.
         For Each rule In Me.SortedChecks
             Try
+                rule.Column.OnValidating(New EventArgs)
                 rule.RunChecks(wait)
+                rule.Column.OnValidated(New ColumnValidatedEventArgs(True))
             Catch ex As InterruptedException
                 Throw New ValidationColumnException(rule.Column, ex)
             Catch ex As IOException

@@ -48,7 +48,13 @@ Public Class ExpressionColumn
         evaluator.AddEnvironmentFunctions(New EvaluationFunctions(DataSource.Schema))
         Dim formula As opCode = evaluator.Parse(_expression)
         For _row = 0 To DataSource.RowsCount - 1
-            _values.Add(Evaluator.ConvertToString(formula.value))
+            Try
+                _values.Add(Evaluator.ConvertToString(formula.value))
+            Catch ex As Reflection.TargetInvocationException
+                ' As a rule does with a value it cannot read: the row is a data error, and the run goes on.
+                _values.Add(Nothing)
+                DataSource.AddError(Me, _row + 1, Nothing, Nothing, New DummyDataRule(Me, ex))
+            End Try
         Next
     End Sub
 

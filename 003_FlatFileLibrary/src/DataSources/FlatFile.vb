@@ -298,7 +298,7 @@ Implements IDisposable
 
     ''' <summary>
     ''' Actions run in list order, so a later replacement on the same column works on the result of
-    ''' an earlier one.
+    ''' an earlier one. A duplicate that a Merge takes into its master gives Nothing.
     ''' </summary>
     Friend Overrides Function ReplaceLine(ByVal line As String, ByVal row As Int32) As String
         Dim result As String = line
@@ -308,6 +308,8 @@ Implements IDisposable
             ElseIf action.Type = EnumActionType.Merge Then
                 Dim merge As MergeRows = CType(action, MergeRows)
                 Dim duplicatesCollection As DuplicateRecordsCollection = CType(merge.Check, UniqueChecker)(row)
+                ' A row that is no master is merged into its master and gives no line.
+                If duplicatesCollection Is Nothing Then Return Nothing
                 For Each r As Replacement In duplicatesCollection.Replacements
                     result = Me.ReplaceValue(result, r.Column, r.Value)
                 Next
@@ -336,7 +338,7 @@ Implements IDisposable
 
     ''' <summary>
     ''' Lookup files are never saved. Without actions, a Dummy saver writes nothing, and a text-file
-    ''' saver first receives a copy of the original file.
+    ''' saver receives a copy of the original file.
     ''' </summary>
     Public Overrides Sub SaveValid()
         If Me.IsLookup Then
@@ -352,6 +354,7 @@ Implements IDisposable
             Select Case (Me.ValidSaver.RecordSaverType)
                 Case RecordSaverType.TextFile
                     CopyOriginalFile()
+                    Exit Sub
                 Case RecordSaverType.Database
                 Case RecordSaverType.Dummy
                     Exit Sub

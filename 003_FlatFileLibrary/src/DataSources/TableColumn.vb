@@ -53,10 +53,10 @@ Public Class TableColumn
 
     Public Event Validating As EventHandler
     Public Event Validated As EventHandler(Of ColumnValidatedEventArgs)
-    Protected Overridable Sub OnValidating(ByVal e As EventArgs)
+    Protected Friend Overridable Sub OnValidating(ByVal e As EventArgs)
         RaiseEvent Validating(Me, e)
     End Sub
-    Protected Overridable Sub OnValidated(ByVal e As ColumnValidatedEventArgs)
+    Protected Friend Overridable Sub OnValidated(ByVal e As ColumnValidatedEventArgs)
         RaiseEvent Validated(Me, e)
     End Sub
 
