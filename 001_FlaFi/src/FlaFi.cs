@@ -387,8 +387,8 @@ namespace FlaFi
         public static void CheckCancellation(object sender, System.Timers.ElapsedEventArgs e)
         {
             ConsoleKeyInfo key_in = new ConsoleKeyInfo();
-            // The flag stops the once-a-second timer from stacking blocking ReadKey calls; it
-            // stays true until a WaitOne(0) on do_checks succeeds.
+            // The flag stops the once-a-second timer from stacking blocking ReadKey calls; after a
+            // key other than c the next tick reads again, until the validation is complete.
             if (!waiting_for_key)
             {
                 waiting_for_key = true;
@@ -406,6 +406,10 @@ namespace FlaFi
                     // do_checks is dereferenced without a null check here, so this assumes
                     // RunChecks returned an event.
                     do_checks.Set();
+                }
+                else
+                {
+                    waiting_for_key = _validation_complete;
                 }
             }
         }

@@ -53,6 +53,17 @@ namespace FlaFi.Tests
         }
 
         [Fact]
+        public void AnotherKeyAndThenCCancelARunningValidation()
+        {
+            var rows = new System.Text.StringBuilder("Id,Qty\n");
+            for (int i = 0; i < 100000; i++) rows.Append(i).Append(",1\n");
+            // x, then c to cancel, then a key for "Press any Key to Exit".
+            var run = new ConsoleRun("orders.xml", Schema, "orders.csv", rows.ToString()).Run("orders.xml", "xc ");
+            Assert.Equal(2, run.ExitCode);
+            Assert.Contains("Validation failed due to execution errors: Process was", run.Output);
+        }
+
+        [Fact]
         public void BrokenSchemaAndExecutionErrorsHaveTheirExitCodes()
         {
             Assert.Equal(3, new ConsoleRun("orders.xml", "<ValidationSchema><File").Run("orders.xml -silent").ExitCode);

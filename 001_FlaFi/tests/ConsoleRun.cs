@@ -1,6 +1,9 @@
 using System;
 using System.Diagnostics;
 using System.IO;
+using System.Text;
+using System.Threading;
+using System.Threading.Tasks;
 
 namespace FlaFi.Tests
 {
@@ -23,11 +26,21 @@ namespace FlaFi.Tests
             }
         }
 
+        /// <summary>
+        /// Keys in input are typed on a terminal (util-linux script), as Mono's ReadKey reads no
+        /// pipe: the first once the run offers [c], each next one 1.5 s later.
+        /// </summary>
         public ConsoleRun Run(string arguments, string input = "")
         {
             string exe = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "FlaFi.exe");
             bool mono = Type.GetType("Mono.Runtime") != null;
-            var start = new ProcessStartInfo(mono ? "mono" : exe, (mono ? "\"" + exe + "\" " : "") + arguments)
+            string program = mono ? "mono" : exe, args = (mono ? "\"" + exe + "\" " : "") + arguments;
+            if (input.Length > 0)
+            {
+                args = "-qec \"stty cols 80 rows 24; " + program + " " + args.Replace("\"", "\\\"") + "\" /dev/null";
+                program = "script";
+            }
+            var start = new ProcessStartInfo(program, args)
             {
                 WorkingDirectory = Folder,
                 UseShellExecute = false,
@@ -37,14 +50,25 @@ namespace FlaFi.Tests
             start.EnvironmentVariables["MONO_IOMAP"] = "all";
             using (Process process = Process.Start(start))
             {
-                process.StandardInput.Write(input);
+                var output = new StringBuilder();
+                var reader = Task.Run(() => { int c; while ((c = process.StandardOutput.Read()) >= 0) lock (output) output.Append((char)c); });
+                for (int waited = 0; input.Length > 0 && waited < 600 && !Text(output).Contains("[c]"); waited++) Thread.Sleep(100);
+                foreach (char key in input)
+                {
+                    Thread.Sleep(1500);
+                    process.StandardInput.Write(key);
+                    process.StandardInput.Flush();
+                }
                 process.StandardInput.Close();
-                Output = process.StandardOutput.ReadToEnd();
-                if (!process.WaitForExit(60000)) { process.Kill(); throw new TimeoutException(Output); }
+                bool ended = process.WaitForExit(60000) && reader.Wait(5000);
+                Output = Text(output);
+                if (!ended) { process.Kill(); throw new TimeoutException(Output); }
                 ExitCode = process.ExitCode;
             }
             return this;
         }
+
+        private static string Text(StringBuilder output) { lock (output) return output.ToString(); }
 
         public string Text(string name) => File.ReadAllText(Path.Combine(Folder, name));
 
