@@ -171,6 +171,7 @@ Public Class AttributeDateTimePicker
         ' Same layout as the other attribute controls: 80 px left, 70 px wide.
         _operator_combo.Location = New Point(Me.Location.X - 80, Me.Location.Y)
         owner.Controls.Add(_operator_combo)
+        owner.Controls.Add(Me)
     End Sub
 
     Public ReadOnly Property AttributeOperator() As FlatFileLibrary.EnumOperator Implements IAttributeControl.AttributeOperator

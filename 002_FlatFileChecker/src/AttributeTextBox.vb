@@ -58,6 +58,7 @@ Public Class AttributeTextBox
         ' before calling AddToForm.
         _operator_combo.Location = New Point(Me.Location.X - 80, Me.Location.Y)
         owner.Controls.Add(_operator_combo)
+        owner.Controls.Add(Me)
     End Sub
 
     Public ReadOnly Property AttributeOperator() As FlatFileLibrary.EnumOperator Implements IAttributeControl.AttributeOperator

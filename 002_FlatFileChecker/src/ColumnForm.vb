@@ -208,7 +208,12 @@ Public Class ColumnForm
             Return
           End If
         Else
-          _col.Name = txtName.Text
+          Try
+            _col.Name = txtName.Text
+          Catch ex As ColumnExistsException
+            errProvider.SetError(txtName, "Column with this name already exists.")
+            Return
+          End Try
         End If
 
         _col.AllowBlankValues = chkAllowNullValues.Checked

@@ -67,6 +67,8 @@ Public Class CompareRuleForm
         If _check Is Nothing Then
             If Not _inWhere Then
                 cmbFileAlias.Text = CType(_parent.Column.DataSource, DataSources.Table).AliasName
+                ' A field that is being created is not in its file's list yet.
+                If Not cmbColumn.Items.Contains(_parent.Column) Then cmbColumn.Items.Add(_parent.Column)
                 cmbColumn.Text = _parent.Column.Name
             End If
         Else
@@ -146,7 +148,7 @@ Public Class CompareRuleForm
         Get
             ' Builds a new checker from the current selections on every read; an existing check
             ' passed in is not modified.
-            Dim column As DataColumn = CType(_column.DataSource, Table).Schema.DataSource(cmbFileAlias.Text).Column(cmbColumn.Text)
+            Dim column As DataColumn = If(CType(_column.DataSource, Table).Schema.DataSource(cmbFileAlias.Text).Column(cmbColumn.Text), _parent.Column)
             Dim column2 As DataColumn = CType(_column.DataSource, Table).Schema.DataSource(cmbFileAlias2.Text).Column(cmbColumn2.Text)
 
             Return New FieldsCompareChecker(_parent, column, column2, cmbCondition.Text, chkNullsEqual.Checked)

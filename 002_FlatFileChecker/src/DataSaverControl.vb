@@ -24,6 +24,12 @@ Public Class DataSaverControl
             rbSaveToFile.Checked = True
             txtSaveTo.Text = My.Settings.DefaultSaveToPath
         End If
+        ' Mono does not move anchored controls that are hidden while the control is resized. The
+        ' designer puts the mapping button where the Evaluate button is, so the distance between
+        ' them is what the hidden mapping controls missed.
+        Dim missed As Integer = btnEvalSaveTo.Left - btnEditMapping.Left
+        btnNewRecordSaver.Left += missed
+        cmbDbRecordSavers.Width += missed
         ' The designer places this over the Evaluate button, so it is moved next to the round
         ' button: 381 + 21 + 5 = 407.
         btnEditMapping.Left = btnNewRecordSaver.Right + 5
@@ -99,8 +105,8 @@ Public Class DataSaverControl
     End Sub
 
     ''' <summary>
-    ''' OK reselects the returned saver. A None result removes the selected mapping from this list
-    ''' only; the schema is left unchanged here.
+    ''' OK reselects the returned saver. An Abort result, a deleted saver, removes the selected
+    ''' mapping from this list only; the schema is left unchanged here.
     ''' </summary>
     Private Sub btnEditMapping_Click(sender As System.Object, e As System.EventArgs) Handles btnEditMapping.Click
         If Source IsNot Nothing Then
@@ -110,7 +116,7 @@ Public Class DataSaverControl
             Select Case f.DialogResult
                 Case Windows.Forms.DialogResult.OK
                     cmbDbRecordSavers.SelectedItem = f.RecordSaver
-                Case Windows.Forms.DialogResult.None
+                Case Windows.Forms.DialogResult.Abort
                     cmbDbRecordSavers.Items.Remove(cmbDbRecordSavers.SelectedItem)
             End Select
         End If

@@ -363,7 +363,8 @@ Public Class DbRecordSaverForm
             Me._schema.RecordSavers.Remove(Me._record_saver)
         End If
 
-        Me.DialogResult = Windows.Forms.DialogResult.None
+        ' A modal dialog closed with None answers Cancel, so the deletion is told by Abort.
+        Me.DialogResult = Windows.Forms.DialogResult.Abort
         Me.Close()
 
     End Sub
@@ -453,6 +454,14 @@ Public Class DbRecordSaverForm
             Me.btnOK.Enabled = True
             Me.errProvider.Clear()
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Mono raises no RowsAdded for a row the user adds, and counts it only after this event.
+    ''' </summary>
+    Private Sub grdMappings_UserAddedRow(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowEventArgs) Handles grdMappings.UserAddedRow
+        Me.btnOK.Enabled = True
+        Me.errProvider.Clear()
     End Sub
 
     ''' <summary>

@@ -221,7 +221,8 @@ Public Class FormDataErrors
         Me.spltFormContainer.Width = Me.Width - 40
         Me.lstErrorMessage.Width = Me.spltFormContainer.Width - 10
         Me.grdErrors.Width = Me.spltFormContainer.Width
-        Me.grdErrors.Height = Me.spltFormContainer.Panel1.Height - 60
+        ' The heights come from the splitter: Mono measures the panels 0 while it lays the form out.
+        Me.grdErrors.Height = Me.spltFormContainer.SplitterDistance - 60
         Me.spltFormContainer.Height = Me.Height - 100
         SetSpliter()
     End Sub
@@ -239,9 +240,9 @@ Public Class FormDataErrors
 
     Private Sub spltFormContainer_SplitterMoved(ByVal sender As System.Object, ByVal e As System.Windows.Forms.SplitterEventArgs) Handles spltFormContainer.SplitterMoved
         'sets the constraint on grid width for auto size columns
-        Me.grdErrors.Height = Me.spltFormContainer.Panel1.Height - 60
+        Me.grdErrors.Height = Me.spltFormContainer.SplitterDistance - 60
         ' The rule list follows the lower panel, leaving 30 pixels for the label above it.
-        Me.lstErrorMessage.Height = Me.spltFormContainer.Panel2.Height - 30
+        Me.lstErrorMessage.Height = Me.spltFormContainer.Height - Me.spltFormContainer.SplitterDistance - Me.spltFormContainer.SplitterWidth - 30
     End Sub
 #End Region
 

@@ -232,10 +232,10 @@ L0:
     End Sub
 
     Private Sub mFileEdit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mFileEdit.Click, menuItemEditSourceFile.Click
-        If Me.treeSourceDefinitions.SelectedNode Is Nothing Then Return
+        Dim sheet As DataSourceNode = TryCast(treeSourceDefinitions.SelectedNode, DataSourceNode)
+        If sheet Is Nothing Then Return
 
-        Dim sheet As TreeNode = treeSourceDefinitions.SelectedNode
-        Dim source As DataSource = CType(sheet, DataSourceNode).Source
+        Dim source As DataSource = sheet.Source
         ShowDataSourceForm(source, False)
     End Sub
 
@@ -1219,7 +1219,7 @@ READ_RESULT:
 
     Private Sub mFilesCopy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mFileCopy.Click, menuItemCopySourceFile.Click
         If treeSourceDefinitions.SelectedNode Is Nothing Then Exit Sub
-        Dim node As DataSourceNode = CType(treeSourceDefinitions.SelectedNode, DataSourceNode)
+        Dim node As DataSourceNode = TryCast(treeSourceDefinitions.SelectedNode, DataSourceNode)
         If node Is Nothing Then Exit Sub
         ' The source is copied through its XML. The alias is replaced with a placeholder, and the
         ' rebuilt source is added only if the form returns OK.
@@ -1297,7 +1297,7 @@ READ_RESULT:
     End Sub
 
     Private Sub mFilePreview_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mFilePreview.Click
-        Dim node As DataSourceNode = CType(treeSourceDefinitions.SelectedNode, DataSourceNode)
+        Dim node As DataSourceNode = TryCast(treeSourceDefinitions.SelectedNode, DataSourceNode)
         If node Is Nothing Then Exit Sub
         Dim source As DataSource = node.Source
         Dim frm As New PreviewDataForm(source)

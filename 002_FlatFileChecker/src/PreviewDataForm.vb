@@ -410,6 +410,8 @@ Public Class PreviewDataForm
                 col.Remove()
             End If
             grdDataPreview.Columns.Remove(column)
+            ' The hidden record number column may have moved one place to the left.
+            _RowColumn = grdDataPreview.Columns("RecordNumber").Index
         End If
     End Sub
 
@@ -614,7 +616,8 @@ Public Class PreviewDataForm
                 r.Visible = True
             Next
         Else
-            Dim isError As Boolean
+            Dim isError As Boolean, visible As Boolean, lastShown As Integer = -1
+            Dim manager As CurrencyManager = CType(BindingContext(grdDataPreview.DataSource), CurrencyManager)
             Dim row As Integer = -1
             ' A bound grid will not hide the row that holds the current cell, so the current cell
             ' is cleared before any row is made invisible.
@@ -639,10 +642,15 @@ Public Class PreviewDataForm
                     End If
                 Next
                 If isError Then
-                    r.Visible = (type = GridViewType.Errors)
+                    visible = (type = GridViewType.Errors)
                 Else
-                    r.Visible = (type = GridViewType.Valid)
+                    visible = (type = GridViewType.Valid)
                 End If
+                ' Mono does not hide the row at the currency manager's position, so the position goes
+                ' back to the last row shown, or on to the next row; a last row left there stays shown.
+                If Not visible AndAlso manager.Position = r.Index Then manager.Position = If(lastShown >= 0, lastShown, r.Index + 1)
+                If visible OrElse manager.Position <> r.Index Then r.Visible = visible
+                If visible Then lastShown = r.Index
                 barViewChanging.Value = r.Index
             Next
             barViewChanging.Visible = False

@@ -59,6 +59,11 @@ Public Class JobTests
                     End Sub)
                 Dim items As TreeNode = Tree(form).Nodes(1)
                 Assert.Equal({"Sku", "Price"}, items.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+                ' With a field selected, the source commands leave it alone.
+                Tree(form).SelectedNode = items.Nodes(0)
+                For Each command As String In {"mFileEdit", "mFileCopy", "mFilePreview"}
+                    Gui.Click(form, command)
+                Next
                 Tree(form).SelectedNode = items
                 Gui.WithDialog(Of FlatFileChecker.FileForm)(Sub() Gui.Click(form, "mFileEdit"),
                     Sub(dialog)
@@ -103,6 +108,14 @@ Public Class JobTests
                         CType(Gui.Member(dialog, "txtName"), TextBox).Text = "Code"
                         Gui.Click(dialog, "btnOK")
                     End Sub)
+                ' A name already in use keeps the dialog open.
+                Tree(form).SelectedNode = Tree(form).Nodes(0).Nodes(0)
+                Gui.WithDialog(Of FlatFileChecker.ColumnForm)(Sub() Gui.Click(form, "mColumnEdit"),
+                    Sub(dialog)
+                        CType(Gui.Member(dialog, "txtName"), TextBox).Text = "Qty"
+                        Gui.Click(dialog, "btnOK")
+                        Assert.True(dialog.Visible)
+                    End Sub)
                 Tree(form).SelectedNode = Tree(form).Nodes(0).Nodes(1)
                 Gui.Click(form, "mColumnCopy")
                 Tree(form).SelectedNode = Tree(form).Nodes(0)
@@ -137,10 +150,25 @@ Public Class JobTests
                 End While
                 Assert.Equal("VALIDATION COMPLETE", CType(status, ToolStripItem).Text)
                 Assert.Equal({"Orders.Id@0", "Orders.Qty@1"}, progress.Where(Function(p) p.StartsWith("Orders.")))
+                ' The preview shows the rows with errors only, then the valid ones.
+                Dim shown As New List(Of String)
+                Tree(form).SelectedNode = Tree(form).Nodes(0)
+                Gui.WithDialog(Of FlatFileChecker.PreviewDataForm)(Sub() Gui.Click(form, "mFilePreview"),
+                    Sub(dialog)
+                        Dim preview As DataGridView = CType(Gui.Member(dialog, "grdDataPreview"), DataGridView)
+                        For Each link As String In {"LnkErrorsFilter_LinkClicked", "lnkShowValid_LinkClicked"}
+                            Gui.Call(dialog, link, Nothing, Nothing)
+                            shown.Add(String.Join(",", preview.Rows.Cast(Of DataGridViewRow).Where(Function(r) r.Visible).Select(Function(r) r.Index)))
+                        Next
+                        dialog.Close()
+                    End Sub)
+                Assert.Equal({"1", "0,2"}, shown)
                 Dim rows As Integer = -1
                 Gui.WithDialog(Of FlatFileChecker.FormDataErrors)(Sub() Gui.Click(form, "btnErrorLog"),
                     Sub(dialog)
                         Dim grid As DataGridView = CType(Gui.Member(dialog, "grdErrors"), DataGridView)
+                        ' The grid and the list of rules have room as the form opens.
+                        Assert.True(grid.Height > 100 AndAlso CType(Gui.Member(dialog, "lstErrorMessage"), Control).Height > 30)
                         rows = grid.Rows.Count
                         ' The user corrects the value of the error and applies the correction.
                         grid.Rows(0).Cells(3).Value = "4"
@@ -268,6 +296,7 @@ Public Class JobTests
                         Dim id As Integer = grid.Columns.Cast(Of DataGridViewColumn).First(Function(c) c.HeaderText = "Id").Index
                         Gui.Call(dialog, "grdDataPreview_ColumnHeaderMouseClick", grid, New DataGridViewCellMouseEventArgs(id, -1, 0, 0, New MouseEventArgs(MouseButtons.Right, 1, 0, 0, 0)))
                         Gui.Click(dialog, "menuColumnHeaderDelete")
+                        Gui.Call(dialog, "grdDataPreview_CellMouseClick", grid, New DataGridViewCellMouseEventArgs(0, 0, 0, 0, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)))
                         dialog.Close()
                     End Sub)
                 Assert.Equal("Id,Qty" & vbLf & "1,7" & vbLf & "3,5" & vbLf, File.ReadAllText(Path.Combine(folder, "orders.csv")).Replace(vbCrLf, vbLf))
@@ -338,6 +367,7 @@ Public Class JobTests
                         Dim saver As Object = Gui.Member(fileForm, "rsRecordSaver")
                         CType(Gui.Member(saver, "chkSaveValid"), CheckBox).Checked = True
                         CType(Gui.Member(saver, "rbDatabase"), RadioButton).Checked = True
+                        Assert.True(CType(Gui.Member(saver, "btnNewRecordSaver"), Control).Right <= CType(saver, Control).ClientSize.Width)
                         Gui.WithDialog(Of FlatFileChecker.DbRecordSaverForm)(Sub() Gui.Click(saver, "btnNewRecordSaver"),
                             Sub(dialog)
                                 CType(Gui.Member(dialog, "txtAlias"), TextBox).Text = "saver"
@@ -346,7 +376,11 @@ Public Class JobTests
                                 tables = tableBox.Items.Cast(Of Object).Select(Function(t) t.ToString()).ToArray()
                                 Choose(dialog, "cmbTableName", "valid_orders")
                                 Dim grid As DataGridView = CType(Gui.Member(dialog, "grdMappings"), DataGridView)
-                                Dim row As Integer = grid.Rows.Add()
+                                ' The user steps into the grid's new row.
+                                grid.CurrentCell = Nothing
+                                grid.CurrentCell = grid.Rows(grid.NewRowIndex).Cells("colFileField")
+                                Dim row As Integer = grid.CurrentCell.RowIndex
+                                Assert.True(CType(Gui.Member(dialog, "btnOK"), Button).Enabled)
                                 grid.Rows(row).Cells("colFileField").Value = "Qty"
                                 grid.Rows(row).Cells("colDatabaseField").Value = "qty"
                                 grid.Rows(row).Cells("colFieldType").Value = "Integer"
@@ -360,6 +394,16 @@ Public Class JobTests
                 Assert.Contains("<OleDbDataSource Alias=""Customers""", xml)
                 Assert.Contains("RecordSaver=""saver""", xml)
                 Assert.Contains("<DatabaseRecordSaver Name=""saver"" Connection=""shop"" Table=""valid_orders"">", xml)
+                ' The saver is deleted from its own dialog, and leaves the list.
+                Dim left As Integer = -1
+                Gui.WithDialog(Of FlatFileChecker.FileForm)(Sub() Gui.Click(form, "mFileEdit"),
+                    Sub(fileForm)
+                        Dim saver As Object = Gui.Member(fileForm, "rsRecordSaver")
+                        Gui.WithDialog(Of FlatFileChecker.DbRecordSaverForm)(Sub() Gui.Click(saver, "btnEditMapping"), Sub(dialog) Gui.Click(dialog, "btnDelete"))
+                        left = CType(Gui.Member(saver, "cmbDbRecordSavers"), ComboBox).Items.Count
+                        fileForm.Close()
+                    End Sub)
+                Assert.Equal(0, left)
             End Using
         End Sub)
     End Sub
@@ -402,7 +446,24 @@ Public Class JobTests
                         CType(Gui.Member(dialog, "txtValue"), TextBox).Text = "3"
                         Gui.Click(dialog, "btnOK")
                     End Sub)
+                ' A compare rule on a field that is being created.
+                Tree(form).SelectedNode = Tree(form).Nodes(0)
+                Gui.WithDialog(Of FlatFileChecker.ColumnForm)(Sub() Gui.Click(form, "mFilesAddFieldDefault"),
+                    Sub(columnForm)
+                        CType(Gui.Member(columnForm, "txtName"), TextBox).Text = "Extra"
+                        Dim newRules As Object = Gui.Member(columnForm, "RulesTreeControl")
+                        Gui.SelectRule(newRules)
+                        Gui.WithDialog(Of FlatFileChecker.CompareRuleForm)(Sub() Gui.Click(newRules, "CompareFieldsToolStripMenuItem"),
+                            Sub(dialog)
+                                Choose(dialog, "cmbFileAlias2", "Orders")
+                                Choose(dialog, "cmbColumn2", "Qty")
+                                Choose(dialog, "cmbCondition", "<")
+                                Gui.Click(dialog, "btnOK")
+                            End Sub)
+                        Gui.Click(columnForm, "btnOK")
+                    End Sub)
                 Dim xml As String = Gui.Saved(form)
+                Assert.Contains("<Compare Condition=""&lt;"" NullsEqual=""False""><Column Name=""Extra"" /><Column Name=""Qty"" /></Compare>", xml)
                 Assert.Contains("<Compare Condition=""&gt;"" NullsEqual=""False""><Column Name=""Qty"" /><Column Name=""Id"" /></Compare>", xml)
                 Assert.Contains("<Query Connection=""db"" Exists=""True""><From>quantities</From><WhereFields><MapField Name=""qty"" Type=""Integer"" /></WhereFields></Query>", xml)
                 Assert.Contains("<Value Condition=""&gt;"" Value=""3"" />", xml)
@@ -454,7 +515,7 @@ Public Class JobTests
             File.WriteAllText(Path.Combine(folder, "templates.xml"), "<Templates><ByKind Name=""ByKind""><Messages><Exists>Product of this kind</Exists></Messages><Source><From>products</From><WhereFields>" &
                 "<MapField Name=""qty"" Type=""Integer""/><ValueField Name=""kind"" Type=""VarChar"" Attribute=""Kind"">" &
                 "<Control Type=""ComboBox"" Caption=""Kind""><Source><From>kinds</From><SelectFields><ValueField Name=""code""/><ValueField Name=""label""/></SelectFields></Source></Control>" &
-                "</ValueField></WhereFields></Source></ByKind></Templates>")
+                "</ValueField><ValueField Name=""note"" Type=""VarChar"" Attribute=""Note""><Control Type=""TextBox"" Caption=""Note""/></ValueField></WhereFields></Source></ByKind></Templates>")
             File.WriteAllText(Path.Combine(folder, "orders.xml"), MainFormTests.Schema.Replace("<File ",
                 "<Connection Name=""db"" ConnectionString=""Data Source=" & db & """/><Template Name=""tpl"" Path=""" & Path.Combine(folder, "templates.xml") & """/><File "))
             Using form As FlatFileChecker.MainForm = Gui.Open(folder, "orders.xml")
@@ -467,10 +528,16 @@ Public Class JobTests
                         Choose(dialog, "cmbQueryName", "ByKind")
                         Dim kinds As ComboBox = CType(CType(Gui.Member(dialog, "pnlAttributes"), Panel).Controls("Kind"), ComboBox)
                         kinds.SelectedItem = kinds.Items.Cast(Of Object).First(Function(i) i.ToString() = "Retired")
+                        ' A field with no condition gets its operator and its value box.
+                        Dim note As Control = CType(Gui.Member(dialog, "pnlAttributes"), Panel).Controls("Note")
+                        note.Text = "x"
+                        note.Parent.Controls.OfType(Of ComboBox).First(Function(c) c.Top = note.Top AndAlso c IsNot note).SelectedItem = "="
                         CType(Gui.Member(dialog, "rbExists"), RadioButton).Checked = True
                         Gui.Click(dialog, "btnSave")
                     End Sub)
-                Assert.Contains("<Query Connection=""db"" Exists=""True"" Template=""tpl""><ByKind><Parameter Name=""Kind"" Value=""R""", Gui.Saved(form))
+                Dim xml As String = Gui.Saved(form)
+                Assert.Contains("<Query Connection=""db"" Exists=""True"" Template=""tpl""><ByKind><Parameter Name=""Kind"" Value=""R""", xml)
+                Assert.Contains("<Parameter Name=""Note"" Value=""x"" Condition=""="" />", xml)
             End Using
         End Sub)
     End Sub
