@@ -463,6 +463,7 @@ ErrHand:
         _schema.AddLink(NewLink)
       Next
     End If
+    Me.DialogResult = Windows.Forms.DialogResult.OK
     Me.Close()
     Exit Sub
 ' On any error a message is shown and the dialog stays open.

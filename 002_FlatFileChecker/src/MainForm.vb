@@ -86,8 +86,8 @@ Public Class MainForm
         ' when the removal succeeds.
         If _schema.Remove(n.Source) Then
             treeSourceDefinitions.Nodes.Remove(n)
-            SchemaChanged(True)
             PopulateControls()
+            SchemaChanged(True)
         Else
             MsgBox("Can not delete file: [" & n.Source.AliasName & "] as it is linked to the other file")
         End If
@@ -791,7 +791,8 @@ READ_RESULT:
 
 
         ' The watcher covers just the schema file: its folder is the path and its file name is the
-        ' filter.
+        ' filter. It is stopped first, as Mono goes on watching the old file when they change.
+        fileWatcher.EnableRaisingEvents = False
         fileWatcher.Path = IO.Path.GetDirectoryName(path)
         fileWatcher.Filter = IO.Path.GetFileName(path)
         fileWatcher.EnableRaisingEvents = True
@@ -898,6 +899,10 @@ READ_RESULT:
     ''' The Save button's Enabled state doubles as the unsaved-changes flag that CloseSchema and
     ''' CreateNewSchema read.
     ''' </summary>
+    Private Sub RulesTreeControl_RulesChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RulesTreeControl.RulesChanged
+        SchemaChanged(True)
+    End Sub
+
     Private Sub SchemaChanged(ByVal CanSave As Boolean)
         btnSave.Enabled = CanSave
         SaveToolStripMenuItem.Enabled = CanSave
@@ -1099,6 +1104,7 @@ READ_RESULT:
             Exit Sub
         End If
         Dim Connections As New ConnectionsForm(_schema.Connections)
+        AddHandler Connections.FormClosed, Sub() SchemaChanged(True)
         Connections.Show(Me)
     End Sub
 
@@ -1108,6 +1114,7 @@ READ_RESULT:
             Exit Sub
         End If
         Dim Templates As New TemplatesForm(_schema.Templates)
+        AddHandler Templates.FormClosed, Sub() SchemaChanged(True)
         Templates.Show(Me)
     End Sub
 
@@ -1161,6 +1168,7 @@ READ_RESULT:
             Catch ex As Exception
                 ShowErrorMessage(ex.Message)
             End Try
+            Exit Sub
         End If
         If _schema Is Nothing Then Exit Sub
         ' isFirstTime lets only one reload prompt through per burst of Changed events. The
@@ -1202,6 +1210,7 @@ READ_RESULT:
         Else
             node.Nodes.Add(New DataColumnNode(dc))
         End If
+        SchemaChanged(True)
 
     End Sub
 
@@ -1242,12 +1251,13 @@ READ_RESULT:
         sourceForm.ShowDialog(Me)
         If sourceForm.DialogResult = Windows.Forms.DialogResult.OK Then _schema.AddDataSource(CType(sourceForm, IDataSourceForm).Datasource)
         PopulateControls()
+        If sourceForm.DialogResult = Windows.Forms.DialogResult.OK Then SchemaChanged(True)
 
     End Sub
 
     Private Sub menuGlobalVariables_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menuGlobalVariables.Click
         Dim frm As New frmGlobalConstants(_schema)
-        frm.ShowDialog(Me)
+        If frm.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then SchemaChanged(True)
 
     End Sub
 
@@ -1273,6 +1283,7 @@ READ_RESULT:
                 calculatedCol = CType(frm.Column, ExpressionColumn)
                 node.Source.AddExpression(calculatedCol)
                 node.Nodes.Add(New DataColumnNode(calculatedCol))
+                SchemaChanged(True)
         End Select
 
     End Sub
@@ -1288,20 +1299,24 @@ READ_RESULT:
         Dim dc As DataColumn = frm.Column
         node.Nodes.Add(New DataColumnNode(dc))
         sheet.AddColumn(dc)
+        SchemaChanged(True)
     End Sub
 
 
     Private Sub menySynonyms_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menySynonyms.Click
         Dim syn_form As New ThesaurusesForm(_schema)
-        syn_form.ShowDialog(Me)
+        If syn_form.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then SchemaChanged(True)
     End Sub
 
     Private Sub mFilePreview_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mFilePreview.Click
         Dim node As DataSourceNode = TryCast(treeSourceDefinitions.SelectedNode, DataSourceNode)
         If node Is Nothing Then Exit Sub
         Dim source As DataSource = node.Source
+        Dim columns As Integer = source.AllColumns.Count
         Dim frm As New PreviewDataForm(source)
         frm.ShowDialog(Me)
+        ' A column deleted in the preview is gone from the schema too.
+        If source.AllColumns.Count <> columns Then SchemaChanged(True)
 
     End Sub
 
@@ -1330,6 +1345,7 @@ READ_RESULT:
         ' Entering the current path or the schema's own path leaves Path unchanged.
         If path = _schema.Path OrElse path = _schema.SchemaPath Then Exit Sub
         _schema.Path = path
+        SchemaChanged(True)
     End Sub
 
 

@@ -1,5 +1,10 @@
 Public Class RulesTreeControl
 
+    ''' <summary>
+    ''' Raised after a rule is added, edited, moved or removed, or its row action is set.
+    ''' </summary>
+    Public Event RulesChanged As EventHandler
+
     Private _col As FlatFileLibrary.DataSources.DataColumn
 
     ''' <summary>
@@ -83,6 +88,7 @@ Public Class RulesTreeControl
                 Else
                     targNode.AddCheck(chk)
                 End If
+                RaiseEvent RulesChanged(Me, EventArgs.Empty)
             End If
         End If
     End Sub
@@ -280,6 +286,7 @@ Public Class RulesTreeControl
                 Dim returnRule = CType(form, IDataRuleForm).DataRule
                 editItem.Column.ReplaceDataRule(editItem, returnRule)
                 node.Check = returnRule
+                RaiseEvent RulesChanged(Me, EventArgs.Empty)
             End If
             node.Refresh()
         End If
@@ -351,6 +358,7 @@ Public Class RulesTreeControl
             form.ShowDialog(Me)
             If form.DialogResult = DialogResult.OK Then
                 selectedRuleTree.AddCheck(form.DataRule)
+                RaiseEvent RulesChanged(Me, EventArgs.Empty)
             End If
         End If
     End Sub
@@ -363,6 +371,7 @@ Public Class RulesTreeControl
             form.ShowDialog(Me)
             If form.DialogResult = DialogResult.OK Then
                 selectedRuleTree.AddCheck(form.DataRule)
+                RaiseEvent RulesChanged(Me, EventArgs.Empty)
             End If
         End If
     End Sub
@@ -375,6 +384,7 @@ Public Class RulesTreeControl
             form.ShowDialog(Me)
             If form.DialogResult = DialogResult.OK Then
                 selectedRuleTree.AddCheck(form.DataRule)
+                RaiseEvent RulesChanged(Me, EventArgs.Empty)
             End If
         End If
     End Sub
@@ -387,6 +397,7 @@ Public Class RulesTreeControl
         form.ShowDialog(Me)
         If form.DialogResult = DialogResult.OK Then
             selectedRuleTree.AddCheck(form.DataRule)
+            RaiseEvent RulesChanged(Me, EventArgs.Empty)
             selectedRuleTree.Refresh()
         End If
     End Sub
@@ -399,6 +410,7 @@ Public Class RulesTreeControl
             form.ShowDialog(Me)
             If form.DialogResult = DialogResult.OK Then
                 selectedRuleTree.AddCheck(form.DataRule)
+                RaiseEvent RulesChanged(Me, EventArgs.Empty)
             End If
         End If
     End Sub
@@ -408,6 +420,7 @@ Public Class RulesTreeControl
         If CanAddWhere(selectedRuleTree) Then
             Dim andCol = New FlatFileLibrary.AndChecksCollection(selectedRuleTree.Check)
             selectedRuleTree.AddWhere(andCol)
+            RaiseEvent RulesChanged(Me, EventArgs.Empty)
         End If
     End Sub
 
@@ -419,6 +432,7 @@ Public Class RulesTreeControl
         form.ShowDialog(Me)
         If form.DialogResult = DialogResult.OK Then
             selectedRuleTree.AddCheck(form.DataRule)
+            RaiseEvent RulesChanged(Me, EventArgs.Empty)
             selectedRuleTree.Refresh()
         End If
     End Sub
@@ -426,11 +440,13 @@ Public Class RulesTreeControl
     Private Sub RemoveToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles DeleteToolStripMenuItem.Click
         Dim selectedRuleTree As RuleTreeNode = CType(treeChecks.SelectedNode, RuleTreeNode)
         selectedRuleTree.RemoveCheck()
+        RaiseEvent RulesChanged(Me, EventArgs.Empty)
     End Sub
 
     Private Sub menuContainerDelete_Click(sender As System.Object, e As System.EventArgs) Handles menuContainerDelete.Click
         Dim selectedRuleTree As RuleTreeNode = CType(treeChecks.SelectedNode, RuleTreeNode)
         selectedRuleTree.RemoveCheck()
+        RaiseEvent RulesChanged(Me, EventArgs.Empty)
     End Sub
 
     Private Sub ANDToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles ANDToolStripMenuItem.Click
@@ -439,6 +455,7 @@ Public Class RulesTreeControl
         Dim cRule As FlatFileLibrary.IDataRule = selectedRuleTree.Check
         ' The new group is added as a child of the selected group.
         selectedRuleTree.AddCheck(New FlatFileLibrary.AndChecksCollection(cRule))
+        RaiseEvent RulesChanged(Me, EventArgs.Empty)
     End Sub
 
     Private Sub ORToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles ORToolStripMenuItem.Click
@@ -446,6 +463,7 @@ Public Class RulesTreeControl
         Dim selectedRuleTree As RuleTreeNode = CType(selectedrule, RuleTreeNode)
         Dim cRule As FlatFileLibrary.IDataRule = selectedRuleTree.Check
         selectedRuleTree.AddCheck(New FlatFileLibrary.OrChecksCollection(cRule))
+        RaiseEvent RulesChanged(Me, EventArgs.Empty)
     End Sub
 
     Private Sub NOTToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles NOTToolStripMenuItem.Click
@@ -453,18 +471,21 @@ Public Class RulesTreeControl
         Dim selectedRuleTree As RuleTreeNode = CType(selectedrule, RuleTreeNode)
         Dim cRule As FlatFileLibrary.IDataRule = selectedRuleTree.Check
         selectedRuleTree.AddCheck(New FlatFileLibrary.NotChecksCollection(cRule))
+        RaiseEvent RulesChanged(Me, EventArgs.Empty)
     End Sub
 
     Private Sub RequiredToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles menuContainerAddRequired.Click
         Dim selectedrule As TreeNode = treeChecks.SelectedNode
         Dim selectedRuleTree As RuleTreeNode = CType(selectedrule, RuleTreeNode)
         selectedRuleTree.AddCheck(New FlatFileLibrary.RequiredChecker(Me.Column, Nothing))
+        RaiseEvent RulesChanged(Me, EventArgs.Empty)
     End Sub
 
     Private Sub menuContainerAddUnique_Click(sender As System.Object, e As System.EventArgs) Handles menuContainerAddUnique.Click
         Dim selectedrule As TreeNode = treeChecks.SelectedNode
         Dim selectedRuleTree As RuleTreeNode = CType(selectedrule, RuleTreeNode)
         selectedRuleTree.AddCheck(New FlatFileLibrary.UniqueChecker(Nothing, Me.Column))
+        RaiseEvent RulesChanged(Me, EventArgs.Empty)
     End Sub
 
     Private Sub menuContainerAddWhere_Click(sender As System.Object, e As System.EventArgs) Handles menuContainerAddWhere.Click
@@ -479,6 +500,7 @@ Public Class RulesTreeControl
             ' added inside it.
             andCol.InWhere = True
             selectedRuleTree.Nodes.Add(New RuleTreeNode(andCol, True))
+            RaiseEvent RulesChanged(Me, EventArgs.Empty)
         End If
     End Sub
 
@@ -505,6 +527,7 @@ Public Class RulesTreeControl
             form.ShowDialog()
             If form.DialogResult = DialogResult.OK Then
                 node.Check.Action = form.Action
+                RaiseEvent RulesChanged(Me, EventArgs.Empty)
             End If
         End If
     End Sub

@@ -55,4 +55,11 @@ Public Class TemplatesForm
         PopulateList()
     End Sub
 
+    ''' <summary>
+    ''' The form is shown modeless, where the button's DialogResult does not close it.
+    ''' </summary>
+    Private Sub btnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClose.Click
+        Me.Close()
+    End Sub
+
 End Class

@@ -18,13 +18,15 @@ Public Class DialogTests
     Public Sub AboutShowsTheProgramAndItsVersion()
         Gui.Run(Sub()
             Using form As FlatFileChecker.MainForm = Gui.Main()
-                Dim version As String = Nothing
+                Dim title As String = Nothing, version As String = Nothing
                 Gui.WithDialog(Of FlatFileChecker.FormAbout)(Sub() Gui.Click(form, "AboutToolStripMenuItem"),
                     Sub(about)
+                        title = CType(Gui.Member(about, "lblTitle"), Label).Text
                         version = CType(Gui.Member(about, "lblVersion"), Label).Text
                         about.Close()
                     End Sub)
-                Assert.StartsWith("Version ", version)
+                Assert.Equal("Flat File Checker", title)
+                Assert.Equal("Version 1.0.0.0", version)
             End Using
         End Sub)
     End Sub
@@ -44,7 +46,9 @@ Public Class DialogTests
                 list.SelectedIndex = 0
                 Gui.Click(dialog, "btnRemove")
                 Assert.NotEmpty(CType(Gui.Member(dialog, "errProvider"), ErrorProvider).GetError(list))
-                dialog.Close()
+                Gui.Click(dialog, "btnClose")
+                Assert.False(dialog.Visible)
+                Assert.True(Gui.SaveEnabled(form))
                 Dim xml As String = Gui.Saved(form)
                 Assert.Contains("<Connection Name=""db"" ConnectionString=""Data Source=a.db""", xml)
                 Assert.Contains("<Connection Name=""shop"" ConnectionString=""Data Source=shop2.db""", xml)
@@ -65,7 +69,9 @@ Public Class DialogTests
                 Next
                 CType(Gui.Member(dialog, "lstTemplates"), ListBox).SelectedIndex = 0
                 Gui.Click(dialog, "btnRemove")
-                dialog.Close()
+                Gui.Click(dialog, "btnClose")
+                Assert.False(dialog.Visible)
+                Assert.True(Gui.SaveEnabled(form))
                 Dim xml As String = Gui.Saved(form)
                 Assert.Contains("<Template Name=""second"" Path=""second.xml""", xml)
                 Assert.DoesNotContain("first.xml", xml)

@@ -130,6 +130,16 @@ Friend Module Gui
         Return Text.RegularExpressions.Regex.Replace(File.ReadAllText(s.SchemaPath), ">\s+<", "><")
     End Function
 
+    ''' <summary>
+    ''' Whether a change enabled Save, in the menu and on the toolbar. The schema is saved then, so
+    ''' the next change starts from a saved schema.
+    ''' </summary>
+    Public Function SaveEnabled(ByVal form As FlatFileChecker.MainForm) As Boolean
+        Dim enabled As Boolean = CType(Member(form, "SaveToolStripMenuItem"), ToolStripItem).Enabled AndAlso CType(Member(form, "btnSave"), ToolStripItem).Enabled
+        [Call](form, "Save")
+        Return enabled
+    End Function
+
     ''' <summary>Answers the next message box with the button of that text (Yes, No, OK).</summary>
     Public Sub Answer(ByVal button As String, ByVal open As Action)
         WithDialog(Of Form)(open, Sub(box)

@@ -20,22 +20,39 @@ Public Class JobTests
     Public Sub SchemaIsOpenedByDropAndRecentMenuSavedAndReloadedAfterAnOutsideEdit()
         Gui.Run(Sub()
             Dim folder As String = Orders()
-            Dim other As String = Gui.Folder("other.xml", MainFormTests.Schema.Replace("Alias=""Orders""", "Alias=""Other"""))
+            File.WriteAllText(Path.Combine(folder, "other.xml"), MainFormTests.Schema.Replace("Alias=""Orders""", "Alias=""Other"""))
             Dim schemaFile As String = Path.Combine(folder, "orders.xml")
             Using form As FlatFileChecker.MainForm = Gui.Main()
+                Gui.Drop(form, Path.Combine(folder, "other.xml"))
                 Gui.Drop(form, schemaFile)
-                Gui.Drop(form, Path.Combine(other, "other.xml"))
-                Assert.Equal("Other", Tree(form).Nodes(0).Text)
                 Dim recent As ToolStripMenuItem = CType(Gui.Member(form, "menRecentItems"), ToolStripMenuItem)
+                recent.DropDownItems.Cast(Of ToolStripItem).First(Function(i) i.Text = Path.Combine(folder, "other.xml")).PerformClick()
+                Assert.Equal("Other", Tree(form).Nodes(0).Text)
                 recent.DropDownItems.Cast(Of ToolStripItem).First(Function(i) i.Text = schemaFile).PerformClick()
                 Assert.Equal("Orders", Tree(form).Nodes(0).Text)
+                ' The schema opened last is edited outside, before any save; the prompt is answered
+                ' after its five-second quiet period, and comes once.
+                Gui.WithDialog(Of Form)(Sub()
+                                            File.WriteAllText(schemaFile, MainFormTests.Schema.Replace("Alias=""Orders""", "Alias=""Edited"""))
+                                            Dim until As Date = Now.AddSeconds(30)
+                                            While Tree(form).Nodes(0).Text <> "Edited" AndAlso Now < until
+                                                Application.DoEvents()
+                                            End While
+                                        End Sub,
+                                        Sub(box)
+                                            Threading.Thread.Sleep(5500)
+                                            box.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Yes").PerformClick()
+                                        End Sub, GetType(MessageBox))
+                Assert.Equal("Edited", Tree(form).Nodes(0).Text)
+                Dim waited As Date = Now.AddSeconds(2)
+                While Now < waited
+                    Application.DoEvents()
+                End While
+                Assert.Empty(Application.OpenForms.OfType(Of Form)().Where(Function(f) f.GetType().DeclaringType Is GetType(MessageBox)))
                 Tree(form).SelectedNode = Tree(form).Nodes(0).Nodes(1)
                 Gui.Click(form, "mColumnDelete")
                 Gui.Click(form, "SaveToolStripMenuItem")
                 Assert.DoesNotContain("Qty", File.ReadAllText(schemaFile))
-                File.WriteAllText(schemaFile, MainFormTests.Schema.Replace("Alias=""Orders""", "Alias=""Edited"""))
-                Gui.Answer("Yes", Sub() Gui.Call(form, "fileWatcher_Changed", Nothing, New FileSystemEventArgs(WatcherChangeTypes.Changed, folder, "orders.xml")))
-                Assert.Equal("Edited", Tree(form).Nodes(0).Text)
                 Gui.Click(form, "CloseToolStripMenuItem")
                 Assert.Equal(0, Tree(form).Nodes.Count)
             End Using
@@ -78,8 +95,10 @@ Public Class JobTests
                         Gui.Click(dialog, "btnSave")
                     End Sub)
                 Assert.Equal({"Sku", "Price"}, Tree(form).Nodes(2).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+                Assert.True(Gui.SaveEnabled(form))
                 Tree(form).SelectedNode = Tree(form).Nodes(1)
                 Gui.Answer("Yes", Sub() Gui.Click(form, "mFileDelete"))
+                Assert.True(Gui.SaveEnabled(form))
                 Assert.Equal({"Orders", "GoodsCopy"}, Tree(form).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
             End Using
         End Sub)
@@ -95,6 +114,7 @@ Public Class JobTests
                         CType(Gui.Member(dialog, "txtName"), TextBox).Text = "Price"
                         Gui.Click(dialog, "btnOK")
                     End Sub)
+                Assert.True(Gui.SaveEnabled(form))
                 Tree(form).SelectedNode = Tree(form).Nodes(0)
                 Gui.WithDialog(Of FlatFileChecker.ColumnForm)(Sub() Gui.Click(form, "mFilesAddFieldCalculated"),
                     Sub(dialog)
@@ -102,6 +122,7 @@ Public Class JobTests
                         CType(Gui.Member(dialog, "txtExpression"), TextBox).Text = "CInt(Field(""Qty"")) * 2"
                         Gui.Click(dialog, "btnOK")
                     End Sub)
+                Assert.True(Gui.SaveEnabled(form))
                 Tree(form).SelectedNode = Tree(form).Nodes(0).Nodes(0)
                 Gui.WithDialog(Of FlatFileChecker.ColumnForm)(Sub() Gui.Click(form, "mColumnEdit"),
                     Sub(dialog)
@@ -124,6 +145,7 @@ Public Class JobTests
                         CType(Gui.Member(dialog, "txtName"), TextBox).Text = "Qty2"
                         Gui.Click(dialog, "btnOK")
                     End Sub)
+                Assert.True(Gui.SaveEnabled(form))
                 Dim xml As String = Gui.Saved(form)
                 Assert.Contains("<Column Name=""Code"">", xml)
                 Assert.Contains("<Column Name=""Price"" Required=""True"" />", xml)
@@ -238,6 +260,7 @@ Public Class JobTests
                         Gui.Click(dialog, "btnAdd")
                         Gui.Click(dialog, "btnSave")
                     End Sub)
+                Assert.True(Gui.SaveEnabled(form))
                 Gui.WithDialog(Of FlatFileChecker.FormErrorLogs)(Sub() Gui.Click(form, "ErrorLogsToolStripMenuItem"),
                     Sub(dialog)
                         CType(Gui.Member(dialog, "txtDataErrors"), TextBox).Text = "data.log"
@@ -249,17 +272,20 @@ Public Class JobTests
                         Grid(dialog, "MinQty", "5")
                         Gui.Click(dialog, "btnOK")
                     End Sub)
+                Assert.True(Gui.SaveEnabled(form))
                 Gui.WithDialog(Of Form)(Sub() Gui.Click(form, "DefaultPathToolStripMenuItem"),
                     Sub(dialog)
                         Dim box As TextBox = dialog.Controls.OfType(Of TextBox)().First()
                         box.Text = "data\"
                         dialog.AcceptButton.PerformClick()
                     End Sub)
+                Assert.True(Gui.SaveEnabled(form))
                 Gui.WithDialog(Of FlatFileChecker.ThesaurusesForm)(Sub() Gui.Click(form, "menySynonyms"),
                     Sub(dialog)
                         Grid(dialog, "colors", "colors.txt", ",")
                         Gui.Click(dialog, "btnOK")
                     End Sub)
+                Assert.True(Gui.SaveEnabled(form))
                 Dim xml As String = Gui.Saved(form)
                 Assert.Contains("<Link PrimaryKey=""Sku"" ForeignKey=""Id"" Lookup=""Items"" DataFile=""Orders"" CaseSensitive=""False""><Enforce /></Link>", xml)
                 Assert.Contains("Path=""data\"" ErrorLog=""data.log"" ExecutionLog=""exec.log""", xml)
@@ -300,6 +326,7 @@ Public Class JobTests
                         dialog.Close()
                     End Sub)
                 Assert.Equal("Id,Qty" & vbLf & "1,7" & vbLf & "3,5" & vbLf, File.ReadAllText(Path.Combine(folder, "orders.csv")).Replace(vbCrLf, vbLf))
+                Assert.True(Gui.SaveEnabled(form))
                 Assert.DoesNotContain("<Column Name=""Id""", Gui.Saved(form))
             End Using
         End Sub)
@@ -321,12 +348,14 @@ Public Class JobTests
                         CType(Gui.Member(dialog, "txtValue"), TextBox).Text = "100"
                         Gui.Click(dialog, "btnOK")
                     End Sub)
+                Assert.True(Gui.SaveEnabled(form))
                 Gui.SelectRule(rules)
                 Gui.Click(rules, "menuContainerAddUnique")
                 Gui.SelectRule(rules)
                 Gui.Click(rules, "ORToolStripMenuItem")
                 Gui.SelectRule(rules, 0)
                 Gui.Click(rules, "DeleteToolStripMenuItem")
+                Assert.True(Gui.SaveEnabled(form))
                 Dim xml As String = Gui.Saved(form)
                 Assert.Contains("<Column Name=""Qty""><Value Condition=""&lt;"" Value=""100"" /><Or /><Unique /></Column>", xml)
             End Using
