@@ -895,14 +895,14 @@ READ_RESULT:
 
     End Function
 
-    ''' <summary>
-    ''' The Save button's Enabled state doubles as the unsaved-changes flag that CloseSchema and
-    ''' CreateNewSchema read.
-    ''' </summary>
     Private Sub RulesTreeControl_RulesChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RulesTreeControl.RulesChanged
         SchemaChanged(True)
     End Sub
 
+    ''' <summary>
+    ''' The Save button's Enabled state doubles as the unsaved-changes flag that CloseSchema and
+    ''' CreateNewSchema read.
+    ''' </summary>
     Private Sub SchemaChanged(ByVal CanSave As Boolean)
         btnSave.Enabled = CanSave
         SaveToolStripMenuItem.Enabled = CanSave
