@@ -457,11 +457,14 @@ Public Class DbRecordSaverForm
     End Sub
 
     ''' <summary>
-    ''' Mono raises no RowsAdded for a row the user adds, and counts it only after this event.
+    ''' Mono raises no RowsAdded for a row the user adds. It raises this event as the user steps
+    ''' into the new row, and again once the typed row is committed and counted.
     ''' </summary>
     Private Sub grdMappings_UserAddedRow(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowEventArgs) Handles grdMappings.UserAddedRow
-        Me.btnOK.Enabled = True
-        Me.errProvider.Clear()
+        If Me.grdMappingsHasRows Then
+            Me.btnOK.Enabled = True
+            Me.errProvider.Clear()
+        End If
     End Sub
 
     ''' <summary>

@@ -1315,8 +1315,11 @@ READ_RESULT:
         Dim columns As Integer = source.AllColumns.Count
         Dim frm As New PreviewDataForm(source)
         frm.ShowDialog(Me)
-        ' A column deleted in the preview is gone from the schema too.
-        If source.AllColumns.Count <> columns Then SchemaChanged(True)
+        ' A column deleted in the preview is gone from the schema and the tree too.
+        If source.AllColumns.Count <> columns Then
+            PopulateControls()
+            SchemaChanged(True)
+        End If
 
     End Sub
 

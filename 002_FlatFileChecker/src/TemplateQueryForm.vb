@@ -261,6 +261,9 @@ L0:
 
         For Each field In Query.QueryTemplate.Fields
             If attControl.Attribute = field.Attribute Then
+                ' The template field names the attribute; the value and operator are the rule's own.
+                Dim stored As ValueFieldCondition = Query(field.Attribute)
+                If stored Is Nothing Then Exit For
 
                 Dim cmbbox As AttributeComboBox = TryCast(control, AttributeComboBox)
                 If Not cmbbox Is Nothing Then
@@ -274,16 +277,16 @@ L0:
                             datasourcerow = DirectCast(cmbbox.Items(i), DataSourceRow)
                             ' Items are matched by Key. If nothing matches, the current selection
                             ' is kept.
-                            If datasourcerow.Key = field.Value Then
+                            If datasourcerow.Key = stored.Value Then
                                 cmbbox.SelectedItem = datasourcerow
                             End If
                         End If
                     Next i
                 Else
-                    control.Text = field.Value
+                    control.Text = stored.Value
                 End If
 
-                If Not field.HasCondition Then attControl.ConditionText = field.Condition
+                If Not field.HasCondition Then attControl.ConditionText = ConditionTypeParser.GetOperatorType(stored.Condition)
 
                 ' Only the first field with a matching attribute is applied.
                 Exit Sub
@@ -313,7 +316,7 @@ L0:
             ' template refills cmbQueryName, and selecting the query name builds combo-box
             ' controls from cmbConnection.Text.
             Me.cmbConnection.SelectedItem = Query.Connection
-            Me.cmbTemplate.SelectedItem = Query.QueryTemplate
+            Me.cmbTemplate.SelectedItem = Query.QueryTemplate.Template
             ' FindStringExact returns -1 if the stored query name is no longer in the template,
             ' which leaves no query selected.
             Me.cmbQueryName.SelectedIndex = cmbQueryName.FindStringExact(Query.QueryTemplate.Name)

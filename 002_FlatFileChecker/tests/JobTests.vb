@@ -326,6 +326,7 @@ Public Class JobTests
                         dialog.Close()
                     End Sub)
                 Assert.Equal("Id,Qty" & vbLf & "1,7" & vbLf & "3,5" & vbLf, File.ReadAllText(Path.Combine(folder, "orders.csv")).Replace(vbCrLf, vbLf))
+                Assert.Equal({"Qty"}, Tree(form).Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
                 Assert.True(Gui.SaveEnabled(form))
                 Assert.DoesNotContain("<Column Name=""Id""", Gui.Saved(form))
             End Using
@@ -405,12 +406,17 @@ Public Class JobTests
                                 tables = tableBox.Items.Cast(Of Object).Select(Function(t) t.ToString()).ToArray()
                                 Choose(dialog, "cmbTableName", "valid_orders")
                                 Dim grid As DataGridView = CType(Gui.Member(dialog, "grdMappings"), DataGridView)
-                                ' The user steps into the grid's new row.
+                                ' The user steps into the grid's new row, which maps nothing yet, then picks a
+                                ' field from the cell's list and ends the edit.
                                 grid.CurrentCell = Nothing
                                 grid.CurrentCell = grid.Rows(grid.NewRowIndex).Cells("colFileField")
                                 Dim row As Integer = grid.CurrentCell.RowIndex
-                                Assert.True(CType(Gui.Member(dialog, "btnOK"), Button).Enabled)
-                                grid.Rows(row).Cells("colFileField").Value = "Qty"
+                                Dim ok As Button = CType(Gui.Member(dialog, "btnOK"), Button)
+                                Assert.False(ok.Enabled)
+                                grid.BeginEdit(False)
+                                CType(grid.EditingControl, ComboBox).SelectedItem = "Qty"
+                                grid.EndEdit()
+                                Assert.True(ok.Enabled)
                                 grid.Rows(row).Cells("colDatabaseField").Value = "qty"
                                 grid.Rows(row).Cells("colFieldType").Value = "Integer"
                                 Gui.Click(dialog, "btnOK")
@@ -567,6 +573,19 @@ Public Class JobTests
                 Dim xml As String = Gui.Saved(form)
                 Assert.Contains("<Query Connection=""db"" Exists=""True"" Template=""tpl""><ByKind><Parameter Name=""Kind"" Value=""R""", xml)
                 Assert.Contains("<Parameter Name=""Note"" Value=""x"" Condition=""="" />", xml)
+                ' Opened again by a double click, the rule shows its template, query name and values.
+                Dim shown As String = Nothing
+                rules = Gui.SelectColumn(form, 0, 1)
+                Gui.SelectRule(rules, 1)
+                Gui.WithDialog(Of FlatFileChecker.TemplateQueryForm)(Sub() Gui.Call(rules, "treeChecks_NodeMouseDoubleClick", Nothing, Nothing),
+                    Sub(dialog)
+                        Dim panel As Panel = CType(Gui.Member(dialog, "pnlAttributes"), Panel)
+                        Dim note As Control = panel.Controls("Note")
+                        shown = String.Join(",", CType(Gui.Member(dialog, "cmbTemplate"), ComboBox).Text, CType(Gui.Member(dialog, "cmbQueryName"), ComboBox).Text,
+                                            panel.Controls("Kind").Text, note.Text, panel.Controls.OfType(Of ComboBox).First(Function(c) c.Top = note.Top AndAlso c IsNot note).Text)
+                        dialog.Close()
+                    End Sub)
+                Assert.Equal("tpl,ByKind,Retired,x,=", shown)
             End Using
         End Sub)
     End Sub
