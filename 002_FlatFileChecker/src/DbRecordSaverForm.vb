@@ -449,18 +449,11 @@ Public Class DbRecordSaverForm
 
     End Sub
 
-    Private Sub grdMappings_RowsAdded(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowsAddedEventArgs) Handles grdMappings.RowsAdded
-        If Me.grdMappingsHasRows Then
-            Me.btnOK.Enabled = True
-            Me.errProvider.Clear()
-        End If
-    End Sub
-
     ''' <summary>
-    ''' Mono raises no RowsAdded for a row the user adds. It raises this event as the user steps
+    ''' Mono raises no RowsAdded for a row the user adds. It raises UserAddedRow as the user steps
     ''' into the new row, and again once the typed row is committed and counted.
     ''' </summary>
-    Private Sub grdMappings_UserAddedRow(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowEventArgs) Handles grdMappings.UserAddedRow
+    Private Sub grdMappings_RowsAdded(ByVal sender As Object, ByVal e As System.EventArgs) Handles grdMappings.RowsAdded, grdMappings.UserAddedRow
         If Me.grdMappingsHasRows Then
             Me.btnOK.Enabled = True
             Me.errProvider.Clear()
