@@ -10,7 +10,7 @@ Public Class AttributeDateTimePicker
         MyBase.New()
         _attribute_name = attribute
         Me.Name = attribute
-        Me.MinDate = Date.MinValue
+        Me.MinDate = DateTimePicker.MinimumDateTime
     End Sub
     Private _attribute_name As String
     Dim oldFormat As System.Windows.Forms.DateTimePickerFormat = Windows.Forms.DateTimePickerFormat.Short
@@ -38,7 +38,7 @@ Public Class AttributeDateTimePicker
             Else
                 ' Text always uses yyyy-MM-dd whatever the display format. The setter reads only
                 ' that form and throws FormatException on anything else.
-                Return _value.ToString("yyyy-MM-dd")
+                Return MyBase.Value.ToString("yyyy-MM-dd")
             End If
         End Get
         Set(ByVal Value As String)
@@ -84,6 +84,7 @@ Public Class AttributeDateTimePicker
                 Format = System.Windows.Forms.DateTimePickerFormat.Custom
                 ' Leaving the empty state always shows day/month/year, whatever Format was before.
                 CustomFormat = "dd/MM/yyyy"
+                _value = MyBase.Value
             End If
         End Set
     End Property
@@ -168,6 +169,7 @@ Public Class AttributeDateTimePicker
             .Items.Add("IS NOT NULL")
         End With
         _operator_combo.Width = 70
+        _operator_combo.Enabled = comobEnabled
         ' Same layout as the other attribute controls: 80 px left, 70 px wide.
         _operator_combo.Location = New Point(Me.Location.X - 80, Me.Location.Y)
         owner.Controls.Add(_operator_combo)
