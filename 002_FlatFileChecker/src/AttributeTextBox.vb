@@ -54,6 +54,7 @@ Public Class AttributeTextBox
             .Items.Add("IS NOT NULL")
         End With
         _operator_combo.Width = 70
+        _operator_combo.Enabled = comobEnabled
         ' Placed 80 px left of this control: 70 px width plus a 10 px gap. Position this control
         ' before calling AddToForm.
         _operator_combo.Location = New Point(Me.Location.X - 80, Me.Location.Y)
