@@ -375,8 +375,9 @@ Public Class CustomQueryForm
         ' connections dialog may have changed it.
         If cmbConnection.SelectedItem IsNot Nothing Then selectedConn = DirectCast(cmbConnection.SelectedItem, Connection)
 
-        Dim frmConn As New ConnectionsForm(_schema.Connections)
-        frmConn.ShowDialog(Me)
+        Using frmConn As New ConnectionsForm(_schema.Connections)
+            frmConn.ShowDialog(Me)
+        End Using
         Me.PopulateConnections()
 
         ' The selection is restored only if the same connection is still in the list.
