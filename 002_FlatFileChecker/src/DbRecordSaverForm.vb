@@ -36,7 +36,7 @@ Public Class DbRecordSaverForm
         Me.New(file)
 
         ' A saver given here puts the dialog in edit mode: Delete is shown, the alias uniqueness
-        ' check is skipped, and the RecordSaver getter updates this object in place.
+        ' check runs only when the alias changes, and the RecordSaver getter updates this object in place.
         _record_saver = RecordSaver
 
     End Sub
@@ -208,10 +208,10 @@ Public Class DbRecordSaverForm
     Private Function AllValuesProvided() As Boolean
 
         ' The checks run in this order and stop at the first failure, setting the error on that
-        ' control. A duplicate alias is only rejected for a new saver.
+        ' control. A duplicate alias is rejected for a new saver, or when an existing saver's alias changes other than in case.
         If FormValidations.TextInField(Me.txtAlias) Then
 
-            If Me._record_saver Is Nothing Then
+            If Me._record_saver Is Nothing OrElse UCase(Me.txtAlias.Text) <> UCase(Me._record_saver.AliasName) Then
                 If Me._schema.RecordSavers.Exists(Me.txtAlias.Text) Then
                     Me.errProvider.SetError(Me.txtAlias, "Record saver with this name already exists in the schema")
                     Return False
