@@ -241,6 +241,7 @@ Public Class DefineFixedWidthFileForm
     ''' </summary>
     Private Sub ColorField(ByVal StartAt As Integer, ByVal Length As Integer, ByVal odd As Boolean)
         Dim pos As Integer = -1
+        If txtPreview.Text.Length = 0 Then Exit Sub
         Do
             pos += 1
             Dim l As Integer = txtPreview.Text.IndexOf(vbLf, pos + 1) - pos
@@ -270,7 +271,7 @@ Public Class DefineFixedWidthFileForm
     Private Sub BoldField(ByVal startAt As Integer, ByVal Length As Integer)
         Dim pos As Integer = -1
 
-        UnboldPreview()
+        If txtPreview.Text.Length = 0 Then Exit Sub
 
         Do
             pos += 1
