@@ -9,6 +9,7 @@ Public Class FileForm
     Private _file As FlatFile
     Private _path As String
     Private _schema As FlatFileSchema
+    Private _isNewFile As Boolean = True
     ''' <summary>
     ''' Constructor for the UI
     ''' </summary>
@@ -34,9 +35,9 @@ Public Class FileForm
     Public Sub New(ByVal name As String, ByVal fileAlias As String, ByVal path As String, ByVal hasPath As Boolean, ByVal schema As FlatFileSchema)
         Me.New(schema)
         txtAlias.Text = fileAlias
-        ' Nothing skips the separator. Any other path gets a trailing backslash so that path &
-        ' name forms a full path.
-        If path Is Nothing Then
+        ' Nothing or an empty path skips the separator. Any other path gets a trailing backslash
+        ' so that path & name forms a full path.
+        If String.IsNullOrEmpty(path) Then
         ElseIf path(Len(path) - 1) <> "\"c Then
             path = path & "\"
         End If
@@ -77,6 +78,7 @@ Public Class FileForm
     Public Sub New(ByVal file As FlatFile)
         Me.New(file.Name, file.AliasName, file.Path, file.HasPath, file.Schema)
         _file = file
+        _isNewFile = False
         ckbHasHeader.Checked = file.HasHeader
         ckbLookup.Checked = file.IsLookup
         txtComment.Text = file.Comment
@@ -221,7 +223,7 @@ Public Class FileForm
         Dim unique As Boolean = True
         ' A new file may not reuse any alias in the schema. An edited file may keep its own alias,
         ' compared without case, and is checked only when the alias changes.
-        If _file Is Nothing AndAlso _schema IsNot Nothing Then
+        If _isNewFile AndAlso _schema IsNot Nothing Then
             If _schema.DataSource(txtAlias.Text) IsNot Nothing Then
                 unique = False
             End If
