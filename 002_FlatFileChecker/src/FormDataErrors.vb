@@ -85,6 +85,11 @@ Public Class FormDataErrors
                     End If
                     ' Kept hidden so CellEndEdit can tell whether the user changed the value.
                     .Cells(6).Value = myerror.Value
+                    ' Records already marked for deletion stay locked after the grid is rebuilt.
+                    If Me._corrections IsNot Nothing AndAlso Me._corrections.IsDeletedRow(curFile, myerror.Row) Then
+                        .ReadOnly = True
+                        .DefaultCellStyle.BackColor = Color.LightGray
+                    End If
                     'save for linking
                     DataErrors.Add(myerror)
                 End With
@@ -267,7 +272,7 @@ Public Class FormDataErrors
         For Each ctl In Me.grdErrors.Controls
             ' A visible vertical scroll bar overlaps the rows, so the line is shortened by its
             ' width.
-            If TypeOf ctl Is VScrollBar Then
+            If TypeOf ctl Is VScrollBar AndAlso ctl.Visible Then
                 'This control is the automatically added vertical scroll bar
                 'Subtract it's width, making rightEdge more accurate
                 rightEdge -= SystemInformation.VerticalScrollBarWidth
@@ -280,8 +285,10 @@ Public Class FormDataErrors
         ' Rows whose record is marked for deletion get a red line through their vertical middle.
         If Me._corrections.IsDeletedRow(ds, rowIndex) Then
             'Draw a horizontal line across the row
-            e.Graphics.DrawLine(New Pen(Brushes.Red, 1), New Point(leftEdge, rowTop + CInt(rowHeight / 2)), _
-                New Point(rightEdge, rowTop + CInt(rowHeight / 2)))
+            Using redPen As New Pen(Brushes.Red, 1)
+                e.Graphics.DrawLine(redPen, New Point(leftEdge, rowTop + CInt(rowHeight / 2)), _
+                    New Point(rightEdge, rowTop + CInt(rowHeight / 2)))
+            End Using
             Using rowerror As New SolidBrush(Me.grdErrors.RowHeadersDefaultCellStyle.ForeColor)
             End Using
         End If
