@@ -266,10 +266,8 @@ ErrHand:
     ' that height.
     If column.ColumnType = DataColumnType.External Then
       Dim DrawRect As New Rectangle(e.Bounds.Location, New Size(e.Bounds.Height, e.Bounds.Height))
-      Dim Img As Icon
       drawBrush = Brushes.DarkSlateBlue
-      Img = Icon.FromHandle(CType(imgListRules.Images(9), Bitmap).GetHicon)
-      e.Graphics.DrawIcon(Img, DrawRect)
+      imgListRules.Draw(e.Graphics, DrawRect.X, DrawRect.Y, DrawRect.Width, DrawRect.Height, 9)
       textLeft = textLeft + e.Bounds.Height
     End If
     ' Draw the text
