@@ -81,8 +81,9 @@ Public Class OleDbSourceForm
         Return False
     End Function
     Private Sub AddConnection_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddConnection.Click
-        Dim dialog As New ConnectionsForm(Me._schema.Connections)
-        dialog.ShowDialog(Me)
+        Using dialog As New ConnectionsForm(Me._schema.Connections)
+            dialog.ShowDialog(Me)
+        End Using
         ' Refills the list so connections added in the dialog can be picked, without losing the
         ' current choice.
         Me.PopulateConnections()
