@@ -31,6 +31,12 @@ Public Class RoundButton
         ' For a width of 24, the horizontal bar runs from x = 6 to x = 20 at mid-height plus 1.
         g.DrawLine(symbolPen, New Point(lwidth - w4, lheight + 1), New Point(lwidth + w4 + 2, lheight + 1))
         g.DrawLine(symbolPen, New Point(lwidth + 1, lheight - h4), New Point(lwidth + 1, lheight + h4 + 2))
+        symbolPen.Dispose()
+        myBrush.Dispose()
+        bgLGB.Dispose()
+        myFont.Dispose()
+        BorderPen2.Dispose()
+        BorderPen.Dispose()
 
     End Sub
 
