@@ -57,7 +57,7 @@ Partial Class UniqueRuleForm
         'rbMultiColumn
         '
         Me.rbMultiColumn.AutoSize = True
-        Me.helpProvider.SetHelpKeyword(Me.rbMultiColumn, "Combination of columns selected in the list bellow will be checked for duplicate v" &
+        Me.helpProvider.SetHelpString(Me.rbMultiColumn, "Combination of columns selected in the list bellow will be checked for duplicate v" &
         "alues.")
         Me.rbMultiColumn.Location = New System.Drawing.Point(12, 47)
         Me.rbMultiColumn.Name = "rbMultiColumn"
