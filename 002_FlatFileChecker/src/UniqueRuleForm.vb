@@ -74,6 +74,7 @@ Public Class UniqueRuleForm
         ' Add any initialization after the InitializeComponent() call.
         Me._parent = parent
         Me._column = column
+        Me._rule = New UniqueChecker(parent, column)
 
     End Sub
 
@@ -224,14 +225,15 @@ Public Class UniqueRuleForm
             Case "Merge"
                 'open merge form
 
-                Dim mergeForm As New MergeActionForm(Me._rule)
-                mergeForm.ShowDialog(Me)
+                Using mergeForm As New MergeActionForm(Me._rule)
+                    mergeForm.ShowDialog(Me)
 
-                ' The existing action is replaced only when the merge dialog returns OK.
-                If mergeForm.DialogResult = Windows.Forms.DialogResult.OK Then
-                    Me._rule.Action = mergeForm.Action
-                    Me._rule.Action.Check = Me._rule
-                End If
+                    ' The existing action is replaced only when the merge dialog returns OK.
+                    If mergeForm.DialogResult = Windows.Forms.DialogResult.OK Then
+                        Me._rule.Action = mergeForm.Action
+                        Me._rule.Action.Check = Me._rule
+                    End If
+                End Using
 
             Case "Report"
 
