@@ -318,7 +318,11 @@ Public Class FieldsCompareChecker
             End If
 
             iMyRow = Me._my_link.LookupRow(row)
-            Me.Condition.FirstValue = Me._my_column.Item(iMyRow)
+            If iMyRow >= 0 Then
+                Me.Condition.FirstValue = Me._my_column.Item(iMyRow)
+            Else
+                Me.Condition.FirstValue = Nothing
+            End If
         End If
 
         If Me._ref_column.Column.DataSource Is Me.Column.DataSource Then
