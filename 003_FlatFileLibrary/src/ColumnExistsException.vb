@@ -20,7 +20,7 @@ Public Class ColumnExistsException
     Sub New(ByVal message As String, ByVal innerException As Exception, _
             ByVal table As DataTable, ByVal column As TableColumn)
         MyBase.New(message, innerException)
-        _table = table
+        _table = TryCast(CObj(table), Table)
         _column = column
     End Sub
 
