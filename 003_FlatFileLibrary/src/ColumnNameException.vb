@@ -13,6 +13,7 @@ Public Class ColumnNameException
     ''' data.
     ''' </summary>
     Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal s As System.Runtime.Serialization.StreamingContext)
+        MyBase.New(info, s)
         _column = DirectCast(info.GetValue("column", GetType(TableColumn)), TableColumn)
 
     End Sub
@@ -42,5 +43,10 @@ Public Class ColumnNameException
             Return _column
         End Get
     End Property
+
+    Public Overrides Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
+        MyBase.GetObjectData(info, context)
+        info.AddValue("column", _column, GetType(TableColumn))
+    End Sub
 
 End Class
