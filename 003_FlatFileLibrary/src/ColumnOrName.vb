@@ -260,10 +260,14 @@ Friend Class ColumnOrName
 #Region "Compare opperators"
 
     ''' <summary>
-    ''' obj must be a DataColumn. Names are compared ignoring case.
+    ''' obj may be a DataColumn or a ColumnOrName; anything else is not equal. Names are compared ignoring case.
     ''' </summary>
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
-        Return Me = CType(obj, DataColumn)
+        Dim otherColumn As DataColumn = TryCast(obj, DataColumn)
+        If otherColumn IsNot Nothing Then Return Me = otherColumn
+        Dim otherName As ColumnOrName = TryCast(obj, ColumnOrName)
+        If otherName IsNot Nothing Then Return Me = otherName
+        Return False
     End Function
 
     Public Overrides Function GetHashCode() As Integer
