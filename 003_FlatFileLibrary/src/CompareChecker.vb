@@ -9,12 +9,13 @@ Partial Public MustInherit Class CompareChecker
     End Sub
 
     ''' <summary>
-    ''' Stores the operator as an enum only; its text form is left unset.
+    ''' Stores the operator as an enum and keeps its text form in step.
     ''' </summary>
     Protected Sub New(ByVal column As DataSources.DataColumn, ByVal parent As IDataRule, _
                       ByVal condition As EnumOperator, ByVal value As String)
         MyBase.New(column, parent)
         _operator = condition
+        _operator_str = ConditionTypeParser.GetOperatorType(condition)
         _value = value
     End Sub
 
