@@ -32,7 +32,7 @@ Friend Module ConditionDateFormat
             ByVal year As String, _
             Optional ByVal br1 As String = "", _
             Optional ByVal br2 As String = "", _
-            Optional ByVal backSlash As String = "\") As String()
+            Optional ByVal backSlash As String = "\\") As String()
         ' Both arrays are built by this method, so DateFormats(i) and RegExpDateFormats(i)
         ' describe the same layout. With the defaults, formats(0) is "dd/MM/yyyy".
         Dim formats(4) As String
