@@ -1,6 +1,6 @@
 ''' <summary>
-''' Per-row corrections for all data sources of one schema. AddCorrection merges entries by row,
-''' and EffectiveCorrections folds the list down to one correction per row.
+''' Per-row corrections for all data sources of one schema. AddCorrection merges entries by row
+''' and source, and EffectiveCorrections folds the list down to one correction per row of each source.
 ''' </summary>
 Public Class CorrectionCollection
     Inherits List(Of IValueCorrection)
@@ -31,8 +31,8 @@ Public Class CorrectionCollection
             Dim lastMasterCorrection As IValueCorrection = Nothing
 
             For Each existingCorrection As IValueCorrection In Me
-                ' Existing entries are matched on row number alone.
-                If existingCorrection.Row = correction.Row Then
+                ' Existing entries are matched on row number and source alias.
+                If existingCorrection.Row = correction.Row AndAlso correction.DataSource.SameAliasWith(existingCorrection.DataSource) Then
                     ' For an incoming update, MasterCorrection returns the existing entry: a
                     ' delete is left as it is, and an update is combined in place. An incoming
                     ' delete is returned itself.
@@ -96,7 +96,7 @@ Public Class CorrectionCollection
     End Function
 
     ''' <summary>
-    ''' Entries for one row are folded in list order, each later entry acting as master over the
+    ''' Entries for one row of one source are folded in list order, each later entry acting as master over the
     ''' result so far. Combining mutates the stored update objects. Example: [Update r5, Delete
     ''' r5, Update r7] gives [Delete r5, Update r7].
     ''' </summary>
@@ -109,7 +109,7 @@ Public Class CorrectionCollection
             If correctionIndexesHandled.Contains(correctionIndex) = False Then
                 masterCorrection = Me(correctionIndex)
                 For nextCorrectionIndex As Integer = correctionIndex + 1 To (Me.Count - 1)
-                    If Me(correctionIndex).Row = Me(nextCorrectionIndex).Row Then
+                    If Me(correctionIndex).Row = Me(nextCorrectionIndex).Row AndAlso Me(correctionIndex).DataSource.SameAliasWith(Me(nextCorrectionIndex).DataSource) Then
                         masterCorrection = Me(nextCorrectionIndex).MasterCorrection(masterCorrection)
                         ' Marking the index stops a later entry from starting a second group
                         ' for the same row.
