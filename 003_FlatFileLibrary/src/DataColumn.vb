@@ -58,7 +58,7 @@ Partial Public Class DataColumn
             Do
                 Select Case nav.Name
                     Case "Comment"
-                        Comment = nav.InnerXml
+                        Comment = nav.Value
                     Case Else
                         ' Rule XML errors are rewrapped with this column's full name and keep the
                         ' original as the inner exception. Other exception types pass through
@@ -186,8 +186,8 @@ Partial Public Class DataColumn
             CustomGeneralFunctions.XmlNodeAppendAttribute(node, "Index", IndexInSchema.ToString(System.Globalization.CultureInfo.CurrentCulture))
         If Not String.IsNullOrEmpty(_comment) Then
             Dim commentNode = Document.CreateNode(Xml.XmlNodeType.Element, "", "Comment", "")
-            ' Written as text, so markup is escaped, while loading reads the Comment with
-            ' InnerXml.
+            ' Written as text, so markup is escaped, and loading reads the Comment back as
+            ' text.
             commentNode.InnerText = _comment
             node.AppendChild(commentNode)
         End If
@@ -282,7 +282,7 @@ Partial Public Class DataColumn
     Public Overrides Function ToString() As String
         If Not String.IsNullOrEmpty(Name) Then Return Name
         ' Only delimited columns fall back to an index label.
-        If ColumnType = FileColumnType.Delimited AndAlso IndexInSchema > 0 Then Return "Column Index(" & IndexInSchema & ")"
+        If ColumnType = FileColumnType.Delimited AndAlso IndexInSchema >= 0 Then Return "Column Index(" & IndexInSchema & ")"
         Return "Column does not have name or index."
     End Function
 End Class
