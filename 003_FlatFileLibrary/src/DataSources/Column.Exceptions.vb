@@ -84,6 +84,7 @@ Namespace DataSources
         ''' Reads the column back from the "column" entry of the serialized data.
         ''' </summary>
         Protected Sub New(ByVal info As SerializationInfo, ByVal s As StreamingContext)
+            MyBase.New(info, s)
             Me._column = CType(info.GetValue("column", GetType(TableColumn)), TableColumn)
         End Sub
 
@@ -112,6 +113,11 @@ Namespace DataSources
                 Return _column
             End Get
         End Property
+
+        Public Overrides Sub GetObjectData(ByVal info As SerializationInfo, ByVal context As StreamingContext)
+            MyBase.GetObjectData(info, context)
+            info.AddValue("column", _column, GetType(TableColumn))
+        End Sub
 
     End Class
 
