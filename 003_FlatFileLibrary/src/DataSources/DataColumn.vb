@@ -96,15 +96,15 @@ Public Class DataColumn
 
         End If
 
-        ' Every child other than Comment is treated as a data rule. Comment keeps its inner
-        ' markup. An XML error is rethrown with the column's full name.
+        ' Every child other than Comment is treated as a data rule. Comment keeps its text
+        ' content. An XML error is rethrown with the column's full name.
         If navigator.MoveToFirstChild Then
 
             Do
 
                 Select Case navigator.Name
 
-                    Case "Comment" : Me.Comment = navigator.InnerXml
+                    Case "Comment" : Me.Comment = navigator.Value
 
                     Case Else
 
@@ -164,9 +164,9 @@ Public Class DataColumn
     End Property
 
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
-        ' Any TableColumn is cast to DataColumn, so it must actually be one.
+        ' A TableColumn that is not a DataColumn is never equal.
         If TypeOf obj Is TableColumn Then
-            Return Me = CType(obj, DataColumn)
+            Return TypeOf obj Is DataColumn AndAlso Me = CType(obj, DataColumn)
         End If
         Return MyBase.Equals(obj)
     End Function
