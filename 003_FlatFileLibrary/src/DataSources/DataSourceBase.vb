@@ -708,11 +708,13 @@ Public MustInherit Class DataSource
             Return Nothing
         End Get
         Set(ByVal value As DataColumn)
-            For Each col As DataColumn In Me.ColumnsToLoad
-                If UCase(col.Name) = UCase(name) Then
-                    col = value
-                End If
-            Next
+            If _columns_load IsNot Nothing Then
+                For i As Integer = 0 To _columns_load.Count - 1
+                    If UCase(_columns_load(i).Name) = UCase(name) Then
+                        _columns_load(i) = value
+                    End If
+                Next
+            End If
         End Set
     End Property
 
