@@ -174,10 +174,10 @@ Namespace DataSources
 
         Public Overrides Function ToString() As String
             ' The name is preferred. The index text is used only for an unnamed file column with
-            ' an index above 0.
+            ' an index of 0 or above.
             If Not String.IsNullOrEmpty(Name) Then
                 Return Name
-            ElseIf Me.ColumnType = DataColumnType.File AndAlso IndexInSchema > 0 Then
+            ElseIf Me.ColumnType = DataColumnType.File AndAlso IndexInSchema >= 0 Then
                 Return "Column Index(" & IndexInSchema & ")"
             Else
                 Return "Column does not have name or index."
