@@ -81,7 +81,7 @@ Namespace DataSources
                     a = 0
                     For Each s As String In valuesArray
                         If a = c.Index Then
-                            If jf.Length = c.StartAt Then
+                            If jf.Length = c.StartAt - 1 Then
                                 jf &= s
                             Else
                                 If jf.Length < c.StartAt + s.Length Then
