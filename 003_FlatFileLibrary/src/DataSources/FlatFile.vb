@@ -187,10 +187,13 @@ Implements IDisposable
         Dim i As Int32
         If File.Exists(path) Then
             Dim sr As New StreamReader(path)
-            If Me.LoadHeader(sr) = False Then
-                Throw New FormatTableException("Failed to load file header.")
-            End If
-            sr.Close()
+            Try
+                If Me.LoadHeader(sr) = False Then
+                    Throw New FormatTableException("Failed to load file header.")
+                End If
+            Finally
+                sr.Close()
+            End Try
         End If
 
         If Header Is Nothing Then
@@ -400,18 +403,24 @@ Implements IDisposable
     End Sub
 
     ''' <summary>
-    ''' Skipped rows and the header are joined with no separator. Example: SkipRows 2 plus a header
+    ''' Skipped rows and the header are joined with line breaks. Example: SkipRows 2 plus a header
     ''' gives three lines in one string.
     ''' </summary>
     Private Function ReadHeader(ByVal Reader As StreamReader) As String
         Dim header As String = ""
         If Me.SkipRows > 0 Then
             For i As Integer = 1 To Me.SkipRows
+                If i > 1 Then
+                    header = header & Environment.NewLine
+                End If
                 header = header & Reader.ReadLine()
             Next
         End If
 
         If Me.HasHeader AndAlso Reader.EndOfStream = False Then
+            If Me.SkipRows > 0 Then
+                header = header & Environment.NewLine
+            End If
             header = header & Reader.ReadLine()
         End If
         Return header
