@@ -25,7 +25,7 @@ Namespace DataSources
             Me.Source = source
             Dim badLines As ICollection(Of Int32)
             Dim column As DataColumn
-            Dim fileSource As FlatFile = CType(source, FlatFile)
+            Dim fileSource As FlatFile = TryCast(source, FlatFile)
             If fileSource Is Nothing Then
                 Throw New ArgumentException("Wrong type of data source. FlatFile was expected", "source")
             End If
