@@ -59,6 +59,14 @@ Namespace DataSources
         <Security.Permissions.SecurityPermission(Security.Permissions.SecurityAction.LinkDemand, Flags:=Security.Permissions.SecurityPermissionFlag.SerializationFormatter)> _
         Public Overrides Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
             MyBase.GetObjectData(info, context)
+            Dim row As Integer = -1
+            If _rows IsNot Nothing Then
+                For Each r As Integer In _rows
+                    row = r
+                    Exit For
+                Next
+            End If
+            info.AddValue("row", row)
         End Sub
 
         Public Sub New(ByVal message As String, ByVal innerException As Exception)
