@@ -27,6 +27,7 @@ Namespace DataSources
             OnLoading(New EventArgs)
 
             Me.OleDbSource.Connection.Open()
+            Try
 
             ' Column and table names are pasted in as written, so names needing brackets or quotes
             ' must already carry them in the schema.
@@ -50,7 +51,10 @@ Namespace DataSources
 
             End While
 
-            Me.OleDbSource.Connection.Close()
+            Finally
+                If _reader IsNot Nothing Then _reader.Close()
+                Me.OleDbSource.Connection.Close()
+            End Try
             ' The header is set after the rows are loaded, from the same ColumnsToLoad order used
             ' in the SELECT.
             SetSourceHeader()
