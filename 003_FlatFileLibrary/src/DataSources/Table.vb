@@ -440,6 +440,10 @@ Namespace DataSources
                 Dim sn As String
                 Dim i As Integer = 0
 
+                If _header Is Nothing Then
+                    Return -1
+                End If
+
                 For Each sn In _header
                     If sn.ToUpper = name.ToUpper Then
                         Return i
