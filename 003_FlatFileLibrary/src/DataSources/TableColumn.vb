@@ -35,7 +35,7 @@ Public Class TableColumn
             source = parent.Schema(alias_name)
         End If
         '------
-        If fullName IsNot Nothing Then
+        If Not String.IsNullOrEmpty(fullName) Then
             If Not source.ColumnExists(col_name) Then
                 Return New DataColumn(source, col_name)
             Else
@@ -176,8 +176,11 @@ Public Class TableColumn
     End Function
 
     Public Overrides Function GetHashCode() As Integer
-        ' FullName is Nothing without a table, so hashing needs the table set.
-        Return FullName.GetHashCode
+        ' Hashes the name ignoring case, matching the = operator; a column without a name hashes to 0.
+        If String.IsNullOrEmpty(Name) Then
+            Return 0
+        End If
+        Return UCase(Name).GetHashCode
     End Function
 
     Public Shared Operator <>(ByVal col1 As TableColumn, ByVal col2 As TableColumn) As Boolean
