@@ -62,7 +62,7 @@ Public Class DateCondition
 		Get
 			Dim tmp As Date
 			Dim sep As Boolean
-			' Lists are always joined with ",", whatever delimiter is configured.
+			' Lists are joined with the configured delimiter.
 			If Me.val2_arr Is Nothing Then Return (val2.ToString(Me._format))
 			Dim txt As String = ""
 			sep = True
@@ -70,7 +70,7 @@ Public Class DateCondition
 				If sep Then
 					sep = False
 				Else
-					txt &= ","
+					txt &= My.Settings.ConditionArrayDelimiter
 				End If
 				txt &= tmp.ToString(_format)
 			Next
@@ -83,7 +83,9 @@ Public Class DateCondition
 			Dim myValue As Date
 			If Date.TryParseExact(value, _format, _
 			      CultureInfo.InvariantCulture, DateTimeStyles.None, myValue) Then
-				If ConditionOperator <> EnumOperator.IsBetween Then
+				If ConditionOperator = EnumOperator.IsIn Then
+					SetSecondValue(New Date() {myValue})
+				ElseIf ConditionOperator <> EnumOperator.IsBetween Then
 					SetSecondValue(myValue)
 				Else
 					Throw New ArgumentException("Expected two date values for Between operator. Only one date was provided: " & value, value)
@@ -252,6 +254,7 @@ End Class
 
 	Sub New()
 		MyBase.New()
+		_message = MyBase.Message
 	End Sub
 
 	''' <summary>
@@ -261,6 +264,8 @@ End Class
 	''' <param name="s">Streaming Context</param>
 	''' <remarks>This constructor is used for deserialization</remarks>
 	Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal s As System.Runtime.Serialization.StreamingContext)
+		MyBase.New(info, s)
+		Me._message = info.GetString("conditionMessage")
 		Me._type = CStr(info.GetValue("type", GetType(String)))
 	End Sub
 
@@ -290,10 +295,13 @@ End Class
 				Flags:=System.Security.Permissions.SecurityPermissionFlag.SerializationFormatter)> _
 	Public Overrides Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
 		MyBase.GetObjectData(info, context)
+		info.AddValue("conditionMessage", Me._message)
+		info.AddValue("type", Me._type)
 	End Sub
 
 	Sub New(ByVal message As String, ByVal innerException As Exception)
 		MyBase.New(message, innerException)
+		_message = message
 	End Sub
 
 	''' <summary>
