@@ -65,7 +65,7 @@ Public Class DuplicatesReport
         End If
     End Sub
 
-    Friend Overrides Function WriteToExtra(ByVal line As String, Optional ByVal row As Integer = 0) As Boolean
+    Friend Overrides Function WriteToExtra(ByVal line As String, ByVal row As Integer) As Boolean
         ' Only negative rows are rejected. Row 0 is accepted.
         If row < 0 Then
             Throw New ArgumentException("Row number should be greater then zero.", "row")
