@@ -49,7 +49,7 @@ Public Class FileRecordSaver : Inherits RecordSaver : Implements IDisposable
         Me.Schema = schema
 
         _path = defintionNavigator.GetAttribute("Path", "")
-        If _path Is Nothing Then
+        If String.IsNullOrEmpty(_path) Then
             Throw New Xml.XmlException("Path attribute must be provided in FileRecordSaver")
         End If
     End Sub
