@@ -227,11 +227,11 @@ Public MustInherit Class FlatFile
         ' no columns are created.
         HasHeader = True
         If File.Exists(path) Then
-            Dim reader As New StreamReader(path)
-            If Not LoadHeader(reader) Then
-                Throw (New FormatTableException("Failed to load file header."))
-            End If
-            reader.Close()
+            Using reader As New StreamReader(path)
+                If Not LoadHeader(reader) Then
+                    Throw (New FormatTableException("Failed to load file header."))
+                End If
+            End Using
         End If
         If Header Is Nothing Then
             Exit Sub
@@ -619,10 +619,12 @@ Public MustInherit Class FlatFile
         Dim line As String = ""
         If SkipRows > 0 Then
             For i As Integer = 1 To SkipRows
+                If i > 1 Then line &= vbNewLine
                 line += Reader.ReadLine()
             Next
         End If
         If HasHeader AndAlso Not Reader.EndOfStream Then
+            If SkipRows > 0 Then line &= vbNewLine
             line += Reader.ReadLine()
         End If
         Return line
@@ -828,7 +830,7 @@ Public MustInherit Class FlatFile
                 End If
                 If _path <> "" AndAlso _path <> "\" AndAlso _path IsNot Nothing Then
                     If Schema IsNot Nothing Then
-                        If _path = Schema.Path Then
+                        If value = Schema.Path Then
                             _path = Nothing
                         Else
                             _path = value
