@@ -253,6 +253,8 @@ Partial Public MustInherit Class GeneralChecker
     Public Overridable Sub Evaluate() Implements IDataRule.Evaluate
         If Column Is Nothing Then
             logger.LogError("Column is not set for the check", "GeneralChecker.Evaluate")
+            OnEvaluated(False, 0)
+            Return
         Else
             If Column.Index < 0 Then
                 logger.LogError("Column " & Column.FullName & " index is not set or is out of range", "GeneralChecker.Evaluate")
@@ -292,6 +294,7 @@ Partial Public MustInherit Class GeneralChecker
 
                     logger.LogError("Index out of range in rule evaluation for column", "GeneralChecker.Evaluate", Column.Name & "(" & i & ")")
                     OnEvaluated(False, errors)
+                    Return
                 End Try
             End If
             _column.DataSource.AddAction(m, i)
@@ -518,13 +521,12 @@ Partial Public MustInherit Class GeneralChecker
 
     ''' <inheritdoc/>
     Public Function CompareTo(ByVal obj As Object) As Integer Implements IComparable.CompareTo
-        ' The argument is not inspected. Unique rules always report themselves as greater and all
-        ' others as smaller, so a sort tends to move Unique rules to the end.
-        If Type = DataRuleType.Unique Then
-            Return 1
-        Else
-            Return -1
-        End If
+        ' Unique rules are greater than all others and rules of the same kind are equal, so a
+        ' sort moves Unique rules to the end.
+        Dim other As GeneralChecker = TryCast(obj, GeneralChecker)
+        Dim otherUnique As Boolean = other IsNot Nothing AndAlso other.Type = DataRuleType.Unique
+        Dim meUnique As Boolean = (Type = DataRuleType.Unique)
+        Return meUnique.CompareTo(otherUnique)
     End Function
 
     Public Overrides Function GetHashCode() As Integer
