@@ -116,6 +116,7 @@ Public Class GoogleMapsGeoChecker
     ''' Parent and its column must be set before checks run.
     ''' </summary>
     Friend Overrides Sub Initiate()
+        If _address_field_names Is Nothing Then Return
         _address_fields = New List(Of TableColumn)
         For Each col As String In _address_field_names
             _address_fields.Add(DirectCast(Parent.Column.DataSource.Column(col), TableColumn))
