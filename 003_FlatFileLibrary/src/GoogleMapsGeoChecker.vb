@@ -9,8 +9,8 @@ Public Class GoogleMapsGeoChecker
 
     Public Sub New(ByVal column As DataSources.DataColumn, ByVal parent As IDataRule)
         MyBase.New(column, parent)
-        ' Columns added through AddAddressColumn are replaced when Initiate rebuilds the list from
-        ' the names.
+        ' Columns added through AddAddressColumn are kept, as Initiate rebuilds the list only from
+        ' names read from a definition.
         _address_fields = New System.Collections.Generic.List(Of DataSources.TableColumn)
     End Sub
 
@@ -84,6 +84,7 @@ Public Class GoogleMapsGeoChecker
     End Function
 
     Friend Overrides Sub Initiate()
+        If _address_field_names Is Nothing Then Return
         _address_fields = New System.Collections.Generic.List(Of DataSources.TableColumn)
         Dim field As String
         For Each field In _address_field_names
