@@ -158,10 +158,12 @@ Public Class Thesaurus
     End Property
 
     ''' <summary>
-    ''' Relative file names are resolved through the schema's AbsolutePath.
+    ''' Relative file names are resolved through the schema's AbsolutePath. Without a schema
+    ''' the file name is returned as given.
     ''' </summary>
     Public ReadOnly Property FullPath() As String
         Get
+            If _schema Is Nothing Then Return Me.File
             Return _schema.AbsolutePath(Me.File)
         End Get
     End Property
@@ -222,6 +224,6 @@ Public Class UpperComparer
     End Function
 
     Public Overloads Function GetHashCode(ByVal obj As Object) As Integer Implements System.Collections.IEqualityComparer.GetHashCode
-        Return obj.ToString.ToUpper.GetHashCode
+        Return obj.ToString.ToUpperInvariant.GetHashCode
     End Function
 End Class
