@@ -32,12 +32,19 @@ Public Class InterruptedException : Inherits Exception
         _column_name = columnName
     End Sub
 
+    Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
+        MyBase.New(info, context)
+        _file_name = info.GetString("FileName")
+        _column_name = info.GetString("ColumnName")
+    End Sub
+
     <Security.Permissions.SecurityPermission(Security.Permissions.SecurityAction.LinkDemand, Flags:=Security.Permissions.SecurityPermissionFlag.SerializationFormatter)> _
     Public Overrides Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
-        ' Only the two names are written, and either may be Nothing.
+        ' The base data and the two names are written, and either name may be Nothing.
         If info Is Nothing Then
             Throw New ArgumentNullException("info")
         End If
+        MyBase.GetObjectData(info, context)
         info.AddValue("FileName", _file_name)
         info.AddValue("ColumnName", _column_name)
     End Sub
