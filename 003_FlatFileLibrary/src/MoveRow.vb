@@ -199,7 +199,7 @@ Public Class MoveRow
     End Property
 
     Public Overrides Function Clone() As Object
-        Return New CopyRow(Me._path, Me.Check)
+        Return New MoveRow(Me._path, Me.Check)
     End Function
 
 
