@@ -40,8 +40,9 @@ Public Class MultipleUniqueChecker
         _unique_columns = New List(Of ColumnOrName)
         For Each column In columns
             _unique_columns.Add(New ColumnOrName(column))
+            If column Is indexColumn Then _hash_column = _unique_columns(_unique_columns.Count - 1)
         Next
-        _hash_column = New ColumnOrName(indexColumn)
+        If _hash_column Is Nothing Then _hash_column = New ColumnOrName(indexColumn)
     End Sub
 
 #End Region
