@@ -124,7 +124,7 @@ Public Class RecordSaverCollection : Implements ICollection(Of RecordSaver), IHa
     ''' <param name="item">Item to be checked for existance in the collection.</param>
     ''' <returns>Does validator exist in collection based on mulitple criterias.</returns>
     Public Function Contains(ByVal item As RecordSaver) As Boolean Implements System.Collections.Generic.ICollection(Of RecordSaver).Contains
-        Return _recordsSavers.Contains(item)
+        Return _recordsSavers.ContainsValue(item)
     End Function
 
 
@@ -184,11 +184,10 @@ Public Class RecordSaverCollection : Implements ICollection(Of RecordSaver), IHa
     End Function
 
     ''' <summary>
-    ''' This enumerator yields DictionaryEntry items holding the alias and the saver, not
-    ''' RecordSaver objects.
+    ''' This enumerator yields the RecordSaver objects, the same as the generic enumerator.
     ''' </summary>
     Public Function GetEnumerator1() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
-        Return _recordsSavers.GetEnumerator()
+        Return GetEnumerator()
     End Function
 
 
