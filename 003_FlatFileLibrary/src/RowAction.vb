@@ -61,10 +61,8 @@ Public MustInherit Class RowAction
     End Operator
 
     Shared Operator >(ByVal action1 As RowAction, ByVal action2 As RowAction) As Boolean
-        ' Equality also compares target text, so two Replace actions with texts "a" and "b"
-        ' are neither less nor equal. Each is then greater than the other.
-        If action1 < action2 OrElse action1 = action2 Then Return False
-        Return True
+        ' Ordering uses only the action type, mirroring operator <.
+        Return action2 < action1
     End Operator
 #End Region
 
@@ -142,6 +140,13 @@ Public MustInherit Class RowAction
     End Function
 
     Public Overrides Function GetHashCode() As Integer
+        Select Case Me.Type
+            Case EnumActionType.Delete
+                Return 0
+            Case EnumActionType.Move, EnumActionType.Copy, EnumActionType.Replace
+                If String.IsNullOrEmpty(Me.TargetText) Then Return 0
+                Return Me.TargetText.GetHashCode()
+        End Select
         Return MyBase.GetHashCode()
     End Function
 
