@@ -131,9 +131,9 @@ Public Class StringCondition
 
             End If
 
-            ' A value containing the configured delimiter becomes a list. The other field is
+            ' IsIn and IsBetween keep the value as a list. The other field is
             ' cleared so only one form is ever set.
-            If ContainsDelimiter(value) Then
+            If ConditionType = EnumOperator.IsIn OrElse ConditionType = EnumOperator.IsBetween Then
 
                 val2_arr = CStringArray(value)
 
