@@ -271,7 +271,7 @@ Public MustInherit Class Table
         Get
 
             For Each tc As TableColumn In SourceColumns
-                If tc.Name.ToUpper = name.ToUpper Then Return tc
+                If tc.Name IsNot Nothing AndAlso tc.Name.ToUpper = name.ToUpper Then Return tc
 
             Next
             Return Nothing
@@ -358,6 +358,8 @@ Public MustInherit Class Table
 
             Dim index As Integer = 0
 
+            If Me._header Is Nothing Then Return -1
+
             For Each col As String In Me._header
                 If col.ToUpper() = name.ToUpper Then
                     Return index
@@ -382,7 +384,7 @@ Public MustInherit Class Table
             Try
 
                 Return Me.matrix(row)(column)
-            Catch ex As IndexOutOfRangeException
+            Catch ex As ArgumentOutOfRangeException
 
                 GlobalErr.logger.LogError("Column Index = " & column & " is out of bounds for RowIndex= " & row, "Table.Cell")
                 Throw
@@ -391,7 +393,7 @@ Public MustInherit Class Table
         Set(ByVal value As String)
             Try
                 Me.matrix(row)(column) = value
-            Catch ex As IndexOutOfRangeException
+            Catch ex As ArgumentOutOfRangeException
                 GlobalErr.logger.LogError("Column Index = " & column & " is out of bounds for RowIndex= " & row, "Table.Cell")
                 Throw
             End Try
@@ -523,7 +525,7 @@ Public Class TableColumn
             tbl = parent.Schema.Item(tableAlias)
         End If
 
-        If fullName IsNot Nothing Then
+        If Not String.IsNullOrEmpty(fullName) Then
             If Not tbl.ColumnExists(name) Then
                 Return tbl.AddColumn(name)
             Else
@@ -733,7 +735,9 @@ Public Class TableColumn
     End Function
 
     Public Overrides Function GetHashCode() As Integer
-        Return FullName.GetHashCode()
+        ' A named column can equal an unnamed one by index while named columns compare only by
+        ' name, so no field of the column can be hashed consistently with equality.
+        Return 0
     End Function
 
     Public Shared Operator <>(ByVal col1 As TableColumn, ByVal col2 As TableColumn) As Boolean
