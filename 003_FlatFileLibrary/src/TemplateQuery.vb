@@ -164,7 +164,7 @@ Public Class TemplateQuery
             Dim first As Boolean = True, param As ValueFieldCondition
             For Each tf As TemplateField In _template_fields
                 If Not String.IsNullOrEmpty(tf.Attribute) Then
-                    param = queryRule.WhereCondition(tf.Attribute)
+                    param = TryCast(queryRule.WhereCondition(tf.Attribute), ValueFieldCondition)
                     If Not param Is Nothing Then
                         If first Then
                             first = False
