@@ -205,6 +205,7 @@ Public Class UniqueChecker
 
     Public Overrides Sub Evaluate()
         ' The index is rebuilt on every run, so it reflects the rows as they are now.
+        _master_records.Clear()
         BuildIndex()
         MyBase.Evaluate()
     End Sub
