@@ -88,6 +88,7 @@ Public Class UniqueChecker
 
 
     Public Overrides Sub Evaluate()
+        _master_records.Clear()
         BuildIndex()
         MyBase.Evaluate()
     End Sub
