@@ -67,8 +67,8 @@ Public Class UpdateRecordCorrection
     End Function
 
     ''' <summary>
-    ''' A later replacement for a column replaces the earlier one completely, including
-    ''' OldValue. Example: "1"→"2" combined with "2"→"3" leaves "2"→"3".
+    ''' A later replacement for a column replaces the earlier one's NewValue and keeps the
+    ''' earlier OldValue. Example: "1"→"2" combined with "2"→"3" leaves "1"→"3".
     ''' </summary>
     Public Overrides Sub Combine(ByVal correction As IValueCorrection)
 
@@ -83,7 +83,7 @@ Public Class UpdateRecordCorrection
                     _replacements.Add(columnReplacement)
                 Else
                     _replacements.Remove(copy)
-                    _replacements.Add(columnReplacement)
+                    _replacements.Add(New ReplaceCorrectionColumn(columnReplacement.Column, copy.OldValue, columnReplacement.NewValue))
                 End If
 
             Next
