@@ -26,6 +26,8 @@ Imports System.Reflection
         MyBase.New(column, parent)
         If Not (myColumn Is Nothing) Then
             Me._my_column = New ColumnOrName(myColumn, parent)
+        Else
+            Me._my_column = New ColumnOrName(Me.Column, parent)
         End If
         Me._type = checkFunction
         Me.Value = value
@@ -426,7 +428,7 @@ Imports System.Reflection
     Public Property MyColumn() As DataColumn
         Get
             If Me._my_column Is Nothing Then
-                Me._my_column = New ColumnOrName(TableColumn.Create(Me.Column.DataSource, Me._my_column.Name, -1))
+                Me._my_column = New ColumnOrName(TableColumn.Create(Me.Column.DataSource, Me.Column.Name, -1))
             End If
             ' If the column was not initiated then it is BadColumn with 
             ' ColumnName set to the Me._my_column_name property
