@@ -115,7 +115,7 @@ Public Class ValueCompareChecker : Inherits CompareChecker
             MyColumn.DataSource.AddColumnToLoad(MyColumn)
         Else
             For Each myDataColumn As DataColumn In MyColumn.DataSource.ColumnsToLoad
-                If myDataColumn Is MyColumn Then
+                If UCase(myDataColumn.Name) = UCase(MyColumn.Name) Then
                     _my_column = New ColumnOrName(myDataColumn, _my_column.Parent)
                     Exit Sub
                 End If
@@ -251,9 +251,9 @@ Public Class ValueCompareChecker : Inherits CompareChecker
                 Throw New NotImplementedException
         End Select
         node = Document.CreateElement("", nodeType, "")
-        ' The Column attribute is written only for nested rules. A top-level rule checks the
-        ' rule's own column.
-        If Not String.IsNullOrEmpty(_my_column.Name) AndAlso Not Parent.Parent Is Nothing Then
+        ' The Column attribute is written for nested rules, and for top-level rules that check
+        ' a column other than the rule's own.
+        If Not String.IsNullOrEmpty(_my_column.Name) AndAlso (Not Parent.Parent Is Nothing OrElse _my_column.Name <> Me.Column.Name) Then
             CustomGeneralFunctions.XmlNodeAppendAttribute(node, "Column", _my_column.Name)
         End If
         ' The condition is written from the parsed operator rather than the raw OperatorString
