@@ -105,7 +105,7 @@ Public Class ValueFieldCondition
                     s = "Error: IN operator must have to parameters."
                 End If
             Case EnumOperator.IsIn
-                s &= "'" & Join(Split(_value, My.Settings.ConditionArrayDelimiter), "','") & "')"
+                s &= " ('" & Join(Split(_value, My.Settings.ConditionArrayDelimiter), "','") & "')"
             Case Else
                 s &= " " & _value
         End Select
@@ -237,12 +237,12 @@ Public Class ValueFieldCondition
     Friend Overrides ReadOnly Property NeedParameter() As Boolean
         Get
             Select Case Me.Condition
-                Case EnumOperator.IsIn, EnumOperator.IsNull, EnumOperator.IsNotNull
+                Case EnumOperator.IsIn, EnumOperator.RegularExpression, EnumOperator.IsNull, EnumOperator.IsNotNull
                     Return False
                 Case Else
-                    ' An empty value is rendered without a placeholder, so no parameter may be
-                    ' added for it.
-                    If String.IsNullOrEmpty(_value) Then Return False
+                    ' An empty value for equality or inequality is rendered as a null test without
+                    ' a placeholder, so no parameter may be added for it.
+                    If String.IsNullOrEmpty(_value) AndAlso (Me.Condition = EnumOperator.IsEqual OrElse Me.Condition = EnumOperator.NotEquals) Then Return False
                     Return True
             End Select
         End Get
