@@ -83,7 +83,7 @@ Partial Class FileForm
         'txtAlias
         '
         Me.txtAlias.BackColor = System.Drawing.Color.White
-        Me.hlpProvider.SetHelpKeyword(Me.txtAlias, "Alias name for the file.")
+        Me.hlpProvider.SetHelpString(Me.txtAlias, "Alias name for the file.")
         Me.txtAlias.Location = New System.Drawing.Point(92, 12)
         Me.txtAlias.Name = "txtAlias"
         Me.hlpProvider.SetShowHelp(Me.txtAlias, True)
@@ -105,7 +105,7 @@ Partial Class FileForm
         '
         Me.txtFile.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.hlpProvider.SetHelpKeyword(Me.txtFile, "Name or path to the data file.")
+        Me.hlpProvider.SetHelpString(Me.txtFile, "Name or path to the data file.")
         Me.txtFile.Location = New System.Drawing.Point(92, 72)
         Me.txtFile.Name = "txtFile"
         Me.hlpProvider.SetShowHelp(Me.txtFile, True)
@@ -155,7 +155,7 @@ Partial Class FileForm
         '
         Me.ckbHasHeader.AutoSize = True
         Me.ckbHasHeader.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.hlpProvider.SetHelpKeyword(Me.ckbHasHeader, "Indicates whether file has header.")
+        Me.hlpProvider.SetHelpString(Me.ckbHasHeader, "Indicates whether file has header.")
         Me.ckbHasHeader.Location = New System.Drawing.Point(250, 22)
         Me.ckbHasHeader.Name = "ckbHasHeader"
         Me.hlpProvider.SetShowHelp(Me.ckbHasHeader, True)
@@ -212,7 +212,7 @@ Partial Class FileForm
         Me.gbFileType.Controls.Add(Me.rbDelimited)
         Me.gbFileType.Controls.Add(Me.ckbHasHeader)
         Me.gbFileType.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.hlpProvider.SetHelpKeyword(Me.gbFileType, "Choose the type of the file.")
+        Me.hlpProvider.SetHelpString(Me.gbFileType, "Choose the type of the file.")
         Me.gbFileType.Location = New System.Drawing.Point(19, 111)
         Me.gbFileType.Name = "gbFileType"
         Me.hlpProvider.SetShowHelp(Me.gbFileType, True)
@@ -234,7 +234,7 @@ Partial Class FileForm
         'ckbLookup
         '
         Me.ckbLookup.AutoSize = True
-        Me.hlpProvider.SetHelpKeyword(Me.ckbLookup, "Indicates whether file should be validated or just used as a lookup.")
+        Me.hlpProvider.SetHelpString(Me.ckbLookup, "Indicates whether file should be validated or just used as a lookup.")
         Me.ckbLookup.Location = New System.Drawing.Point(306, 14)
         Me.ckbLookup.Name = "ckbLookup"
         Me.hlpProvider.SetShowHelp(Me.ckbLookup, True)
@@ -315,7 +315,7 @@ Partial Class FileForm
         '
         'txtQualifier
         '
-        Me.hlpProvider.SetHelpKeyword(Me.txtQualifier, "Text qualifier in the value separated file.")
+        Me.hlpProvider.SetHelpString(Me.txtQualifier, "Text qualifier in the value separated file.")
         Me.txtQualifier.Location = New System.Drawing.Point(119, 243)
         Me.txtQualifier.MaxLength = 1
         Me.txtQualifier.Name = "txtQualifier"
@@ -335,7 +335,7 @@ Partial Class FileForm
         Me.gbDelimiter.Controls.Add(Me.rbComma)
         Me.gbDelimiter.Controls.Add(Me.txtDelimiter)
         Me.gbDelimiter.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.hlpProvider.SetHelpKeyword(Me.gbDelimiter, "Delimiter in the value separated file.")
+        Me.hlpProvider.SetHelpString(Me.gbDelimiter, "Delimiter in the value separated file.")
         Me.gbDelimiter.Location = New System.Drawing.Point(19, 176)
         Me.gbDelimiter.Name = "gbDelimiter"
         Me.hlpProvider.SetShowHelp(Me.gbDelimiter, True)
