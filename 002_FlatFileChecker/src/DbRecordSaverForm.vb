@@ -433,8 +433,9 @@ Public Class DbRecordSaverForm
             selectedConnection = DirectCast(Me.cmbConnection.SelectedItem, Connection)
         End If
 
-        Dim ConnectionEditDlg As New ConnectionsForm(Me._schema.Connections)
-        ConnectionEditDlg.ShowDialog(Me)
+        Using ConnectionEditDlg As New ConnectionsForm(Me._schema.Connections)
+            ConnectionEditDlg.ShowDialog(Me)
+        End Using
 
         Me.PopulateConnections()
 

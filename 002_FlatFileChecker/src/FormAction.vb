@@ -65,9 +65,10 @@ Public Class FormAction
                 If cmbAction.Text = "DupesReport" Then
                     _action = New DuplicatesReport(txtTarget.Text, CType(_check, UniqueChecker))
                 Else
-                    Dim mergeForm As New MergeActionForm(_check)
-                    If mergeForm.ShowDialog(Me) <> Windows.Forms.DialogResult.OK Then Exit Sub
-                    _action = mergeForm.Action
+                    Using mergeForm As New MergeActionForm(_check)
+                        If mergeForm.ShowDialog(Me) <> Windows.Forms.DialogResult.OK Then Exit Sub
+                        _action = mergeForm.Action
+                    End Using
                 End If
             Case Else
                 _action = RowActionCreator.Create(CType([Enum].Parse(GetType(EnumActionType), cmbAction.Text), EnumActionType), _check, txtTarget.Text)

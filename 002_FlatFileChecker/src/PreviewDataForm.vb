@@ -513,7 +513,9 @@ Public Class PreviewDataForm
             If _corrections.IsDeletedRow(_table, rowNumber) Then
                 ' y + h / 2 is a Double and is rounded when converted, for example y = 22 and h =
                 ' 25 gives 34.5, which becomes 34.
-                e.Graphics.DrawLine(New Pen(Brushes.Red, 1), New Point(x, y + h / 2), New Point(w, y + h / 2))
+                Using redPen As New Pen(Brushes.Red, 1)
+                    e.Graphics.DrawLine(redPen, New Point(x, y + h / 2), New Point(w, y + h / 2))
+                End Using
 
                 Using drawBrush As New SolidBrush(grdDataPreview.RowHeadersDefaultCellStyle.ForeColor)
                 End Using
