@@ -166,7 +166,7 @@ Public MustInherit Class FlatFile
                             Next
 
                         Case "Comment" '  Reading Comment
-                            Me.Comment = navigator.InnerXml
+                            Me.Comment = navigator.Value
 
                         ' Only Columns, Expressions and Comment children are accepted.
                         Case Else

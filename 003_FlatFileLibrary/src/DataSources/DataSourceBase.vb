@@ -140,7 +140,7 @@ Public MustInherit Class DataSource
                             Me.AddExpression(expr)
                         Next
                     Case "Comment"
-                        Me.Comment = path.InnerXml
+                        Me.Comment = path.Value
                     Case Else
                         Throw New XmlException("Node '" & path.Name & "' is not acceptable in the File node.")
                 End Select
