@@ -235,7 +235,11 @@ Public Class FieldsCompareChecker
                 SetLink(Parent, _my_column.Column, _my_link)
             End If
             rowNumber = _my_link.LookupRow(row)
-            Condition.FirstValue = _my_column.Cell(rowNumber)
+            If rowNumber >= 0 Then
+                Condition.FirstValue = _my_column.Cell(rowNumber)
+            Else
+                Condition.FirstValue = Nothing
+            End If
         End If
         If _ref_column.Column.DataSource.SameAliasWith(Me.Column.DataSource) Then
             Condition.SecondValue = _ref_column.Cell(row)
