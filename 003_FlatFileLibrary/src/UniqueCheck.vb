@@ -30,8 +30,9 @@ Public Class MultipleUniqueChecker
         _unique_columns = New List(Of ColumnOrName)
         For Each col As DataSources.DataColumn In columns
             _unique_columns.Add(New ColumnOrName(col))
+            If col Is indexColumn Then _hash_column = _unique_columns(_unique_columns.Count - 1)
         Next
-        _hash_column = New ColumnOrName(indexColumn)
+        If _hash_column Is Nothing Then _hash_column = New ColumnOrName(indexColumn)
     End Sub
 
     Private ReadOnly _unique_columns As List(Of ColumnOrName)
