@@ -271,7 +271,7 @@ Friend Class ColumnOrName
     End Function
 
     Public Overrides Function GetHashCode() As Integer
-        Return Me.Name.GetHashCode
+        Return UCase(Me.Name).GetHashCode
     End Function
 
     Shared Operator =(ByVal val1 As ColumnOrName, ByVal val2 As DataColumn) As Boolean
