@@ -49,7 +49,7 @@ Public Class ActionAndLogTests
     <Fact>
     Public Sub EditedRuleKeepsItsActionAndTheSavedSchemaItsName()
         Dim run As New SchemaRun("schema.xml", SchemaRun.Xml(
-            "<File Alias=""O"" Name=""o.csv"" HasHeader=""True"" Delimiter="",""><Columns><Column Name=""Qty"">" &
+            "<File Alias=""O"" Name=""o.csv"" HasHeader=""True"" Delimiter="",""><Comment>a &amp; b</Comment><Columns><Column Name=""Qty""><Comment>c &lt; d</Comment>" &
             "<Expression VB=""CInt(Field(&quot;Qty&quot;))"" Condition=""&gt;"" Value=""0"" Type=""Number""><Action><Move Path=""moved.csv""/></Action></Expression>" &
             "</Column></Columns></File>"))
         Dim column As DataSources.DataColumn = run.Load().Schema.DataSources.First().Column("Qty")
@@ -59,6 +59,30 @@ Public Class ActionAndLogTests
         Dim saved As String = run.Schema.GetNode().OuterXml
         Assert.Contains("<ValidationSchema Name=""Test""", saved)
         Assert.Contains("Value=""1"" Type=""String""><Action><Move Path=""moved.csv"" /></Action>", saved)
+        ' Comments come back as the text they were.
+        Assert.Contains("<Comment>a &amp; b</Comment>", saved)
+        Assert.Contains("<Comment>c &lt; d</Comment>", saved)
+    End Sub
+
+    <Fact>
+    Public Sub CorrectedErrorsOfTwoSourcesOnOneRowAreAllWrittenAndSkippedLinesStay()
+        Dim rule As String = "<Columns><Column Name=""Qty""><Value Column=""Qty"" Condition=""&gt;"" Value=""0""/></Column></Columns></File>"
+        Dim run As New SchemaRun("schema.xml", SchemaRun.Xml(
+            "<File Alias=""A"" Name=""a.csv"" HasHeader=""True"" SkipRows=""2"" Delimiter="","">" & rule &
+            "<File Alias=""B"" Name=""b.csv"" HasHeader=""True"" Delimiter="","">" & rule),
+            "a.csv", "exported" & vbLf & "today" & vbLf & "Qty" & vbLf & "0" & vbLf & "5" & vbLf,
+            "b.csv", "Qty" & vbLf & "-1" & vbLf & "6" & vbLf)
+        run.Run()
+        ' As the errors form corrects the value of each error, then applies the corrections.
+        Dim corrections As New CorrectionCollection(run.Schema)
+        For Each source As DataSources.DataSource In run.Schema.DataSources
+            For Each dataError As DataSources.DataError In source.Errors
+                corrections.AddCorrection(New UpdateRecordCorrection(dataError.Row, dataError.Column, "1", dataError.Value))
+            Next
+        Next
+        corrections.Apply()
+        Assert.Equal("exported" & vbLf & "today" & vbLf & "Qty" & vbLf & "1" & vbLf & "5" & vbLf, run.Text("a.csv").Replace(vbCrLf, vbLf))
+        Assert.Equal("Qty" & vbLf & "1" & vbLf & "6" & vbLf, run.Text("b.csv").Replace(vbCrLf, vbLf))
     End Sub
 
     <Fact>

@@ -60,12 +60,13 @@ Public Class DatabaseTests
     <Fact>
     Public Sub QueryRulesAskOnceARowAndATemplateParameterTakesItsTemplateField()
         Dim run As New SchemaRun("templates.xml", "<Templates><ActiveProduct Name=""ActiveProduct""><Messages><Exists>Active product</Exists></Messages><Source><From>products</From><WhereFields>" &
-            "<MapField Name=""product"" Type=""VarChar""/><ValueField Name=""active"" Type=""Integer"" Attribute=""State""/></WhereFields></Source></ActiveProduct></Templates>")
+            "<ValueField Name=""active"" Type=""Integer"" Attribute=""State""/><MapField Name=""product"" Type=""VarChar""/></WhereFields></Source></ActiveProduct></Templates>")
         Orders(run, "<Column Name=""Cust""><Query Connection=""db"" Exists=""True""><From>customers</From><WhereFields><MapField Name=""code"" Type=""VarChar""/></WhereFields></Query></Column>" &
-               "<Column Name=""Product""><Query Connection=""db"" Template=""tpl"" Exists=""True""><ActiveProduct><Parameter Name=""State"" Condition=""="" Value=""1""/></ActiveProduct></Query></Column>",
+               "<Column Name=""Product""><Query Connection=""db"" Template=""tpl"" Exists=""True""><ActiveProduct><Parameter Name=""State"" Condition=""="" Value=""1""/></ActiveProduct></Query>" &
+               "<Query Connection=""db"" Template=""tpl"" Exists=""True""><ActiveProduct><Parameter Name=""State"" Condition=""REGEXP"" Value=""^1$""/></ActiveProduct></Query></Column>",
                "<Template Name=""tpl"" Path=""" & Path.Combine(run.Folder, "templates.xml") & """/>")
         Assert.Equal({"O.Cust=ZZ", "O.Product=p2"}, run.Errors.OrderBy(Function(s) s))
-        Assert.Equal({"Query rule.", "Active product(State=1)"}, run.Schema.DataSources.First().Errors.SelectMany(Function(e) e.Checks).Select(Function(c) c.ErrorMessage))
+        Assert.Equal({"Query rule.", "Active product(State=1)", "Active product(State=^1$)"}, run.Schema.DataSources.First().Errors.SelectMany(Function(e) e.Checks).Select(Function(c) c.ErrorMessage))
     End Sub
 
     <Fact>

@@ -6,7 +6,7 @@ Imports Xunit
 Public Class RuleTests
 
     Private Shared Function FileXml(ByVal columns As String, Optional ByVal more As String = "") As String
-        Return SchemaRun.Xml("<File Alias=""T"" Name=""t.csv"" HasHeader=""True"" Delimiter="",""><Columns>" & columns & "</Columns>" & more & "</File>")
+        Return SchemaRun.Xml("<File Alias=""T"" Name=""t.csv"" HasHeader=""True"" Delimiter="","" StringQualifier=""&quot;""><Columns>" & columns & "</Columns>" & more & "</File>")
     End Function
 
     Private Shared Function Check(ByVal columns As String, ByVal data As String, Optional ByVal more As String = "") As List(Of String)
@@ -26,11 +26,12 @@ Public Class RuleTests
             "<Column Name=""H""><Value Column=""H"" Condition=""IS NULL"" Value=""""/></Column>" &
             "<Column Name=""I""><Value Column=""I"" Condition=""IS NOT NULL"" Value=""""/></Column>" &
             "<Column Name=""J"" Format=""yyyy-MM-dd""><Value Column=""J"" Condition=""&lt;"" Value=""2000-01-01""/></Column>" &
-            "<Column Name=""K""><Length Column=""K"" Condition=""&lt;="" Value=""3""/></Column>"
-        Dim data As String = "A,B,C,D,E,F,G,H,I,J,K" & vbLf &
-            "1,2,10,x,Nan,a@x.com,30,,v,1999-12-31,abc" & vbLf &
-            "2,1,9,z,Bob,bad,70,h,,2000-01-02,abcd" & vbLf
-        Assert.Equal({"T.A=2", "T.B=1", "T.C=9", "T.D=z", "T.E=Bob", "T.F=bad", "T.G=70", "T.H=h", "T.I=", "T.J=2000-01-02", "T.K=abcd"},
+            "<Column Name=""K""><Length Column=""K"" Condition=""&lt;="" Value=""3""/></Column>" &
+            "<Column Name=""M""><Value Column=""M"" Condition=""&gt;"" Value=""01\02\2000""/></Column>"
+        Dim data As String = "A,B,C,D,E,F,G,H,I,J,K,M" & vbLf &
+            "1,2,10,x,Nan,a@x.com,30,,v,1999-12-31,abc,02\02\2000" & vbLf &
+            "2,1,9,z,Bob,bad,70,h,,2000-01-02,abcd,31\01\2000" & vbLf
+        Assert.Equal({"T.A=2", "T.B=1", "T.C=9", "T.D=z", "T.E=Bob", "T.F=bad", "T.G=70", "T.H=h", "T.I=", "T.J=2000-01-02", "T.K=abcd", "T.M=31\01\2000"},
                      Check(columns, data).OrderBy(Function(s) s))
     End Sub
 
@@ -41,10 +42,11 @@ Public Class RuleTests
             "<Column Name=""Name""><Required/></Column>" &
             "<Column Name=""Note""><Empty/></Column>" &
             "<Column Name=""Low""><Compare Column=""High"" Condition=""&lt;""/></Column><Column Name=""High""/>" &
-            "<Column Name=""Part""><Unique><Column Name=""Part""/><Column Name=""Site""/></Unique></Column><Column Name=""Site""/>"
-        Dim data As String = "Id,Name,Note,Low,High,Part,Site" & vbLf &
-            "1,Ann,n,1,2,p,s1" & vbLf & "2,,n,5,3,p,s2" & vbLf & "2,Cy,,2,9,p,s1" & vbLf
-        Assert.Equal({"T.Id=2", "T.Low=5", "T.Name=", "T.Note=", "T.Part=p"}, Check(columns, data).OrderBy(Function(s) s))
+            "<Column Name=""Part""><Unique><Column Name=""Part""/><Column Name=""Site""/></Unique></Column><Column Name=""Site""/>" &
+            "<Column Name=""Payer""><Compare Column=""Buyer"" Condition=""=""/></Column><Column Name=""Buyer""/>"
+        Dim data As String = "Id,Name,Note,Low,High,Part,Site,Payer,Buyer" & vbLf &
+            "1,Ann,n,1,2,p,s1,""Doe, J"",""Doe, J""" & vbLf & "2,,n,5,3,p,s2,Roe,""Doe, J""" & vbLf & "2,Cy,,2,9,p,s1,Cy,Cy" & vbLf
+        Assert.Equal({"T.Id=2", "T.Low=5", "T.Name=", "T.Note=", "T.Part=p", "T.Payer=Roe"}, Check(columns, data).OrderBy(Function(s) s))
     End Sub
 
     <Fact>
