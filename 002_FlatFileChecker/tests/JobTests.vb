@@ -511,26 +511,31 @@ Public Class JobTests
         Gui.Run(Sub()
             Dim folder As String = Orders()
             File.WriteAllText(Path.Combine(folder, "fixed.txt"), "A0112" & vbLf & "B0205" & vbLf)
+            ' A sample file with no lines yet is defined the same way.
+            File.WriteAllText(Path.Combine(folder, "empty.txt"), "")
             Using form As FlatFileChecker.MainForm = Gui.Open(folder, "orders.xml")
-                Gui.WithDialog(Of FlatFileChecker.FileForm)(Sub() Gui.Click(form, "mFileAdd"),
-                    Sub(dialog)
-                        CType(Gui.Member(dialog, "txtFile"), TextBox).Text = Path.Combine(folder, "fixed.txt")
-                        CType(Gui.Member(dialog, "txtAlias"), TextBox).Text = "Fixed"
-                        CType(Gui.Member(dialog, "chkGetColumnNames"), CheckBox).Checked = False
-                        CType(Gui.Member(dialog, "rbFixedPosition"), RadioButton).Checked = True
-                        Gui.WithDialog(Of FlatFileChecker.DefineFixedWidthFileForm)(Sub() Gui.Click(dialog, "btnDefineFixedColumns"),
-                            Sub(define)
-                                For Each field As String() In {New String() {"Code", "1", "3"}, New String() {"Num", "4", "2"}}
-                                    CType(Gui.Member(define, "txtFieldName"), TextBox).Text = field(0)
-                                    CType(Gui.Member(define, "txtFieldStartAt"), TextBox).Text = field(1)
-                                    CType(Gui.Member(define, "txtFieldLength"), TextBox).Text = field(2)
-                                    Gui.Click(define, "btnAddColumn")
-                                Next
-                                Gui.Click(define, "btnSave")
-                            End Sub)
-                        Gui.Click(dialog, "btnSave")
-                    End Sub)
+                For Each sample As String In {"Fixed", "Empty"}
+                    Gui.WithDialog(Of FlatFileChecker.FileForm)(Sub() Gui.Click(form, "mFileAdd"),
+                        Sub(dialog)
+                            CType(Gui.Member(dialog, "txtFile"), TextBox).Text = Path.Combine(folder, sample.ToLower() & ".txt")
+                            CType(Gui.Member(dialog, "txtAlias"), TextBox).Text = sample
+                            CType(Gui.Member(dialog, "chkGetColumnNames"), CheckBox).Checked = False
+                            CType(Gui.Member(dialog, "rbFixedPosition"), RadioButton).Checked = True
+                            Gui.WithDialog(Of FlatFileChecker.DefineFixedWidthFileForm)(Sub() Gui.Click(dialog, "btnDefineFixedColumns"),
+                                Sub(define)
+                                    For Each field As String() In {New String() {"Code", "1", "3"}, New String() {"Num", "4", "2"}}
+                                        CType(Gui.Member(define, "txtFieldName"), TextBox).Text = field(0)
+                                        CType(Gui.Member(define, "txtFieldStartAt"), TextBox).Text = field(1)
+                                        CType(Gui.Member(define, "txtFieldLength"), TextBox).Text = field(2)
+                                        Gui.Click(define, "btnAddColumn")
+                                    Next
+                                    Gui.Click(define, "btnSave")
+                                End Sub)
+                            Gui.Click(dialog, "btnSave")
+                        End Sub)
+                Next
                 Assert.Equal({"Code", "Num"}, Tree(form).Nodes(1).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+                Assert.Equal({"Code", "Num"}, Tree(form).Nodes(2).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
                 Assert.Contains("<Column Name=""Num"" StartAt=""4"" Length=""2"" />", Gui.Saved(form))
             End Using
         End Sub)
@@ -611,8 +616,22 @@ Public Class JobTests
                             End Sub)
                         Gui.Click(dialog, "btnOK")
                     End Sub)
+                ' A second unique rule on the combination of both columns, indexed on Qty.
+                Gui.SelectRule(rules)
+                Gui.Click(rules, "menuContainerAddUnique")
+                Gui.SelectRule(rules, 2)
+                Gui.WithDialog(Of FlatFileChecker.UniqueRuleForm)(Sub() Gui.Call(rules, "treeChecks_NodeMouseDoubleClick", Nothing, Nothing),
+                    Sub(dialog)
+                        CType(Gui.Member(dialog, "rbMultiColumn"), RadioButton).Checked = True
+                        For Each item As ListViewItem In CType(Gui.Member(dialog, "lstColumns"), ListView).Items
+                            item.Checked = True
+                        Next
+                        Choose(dialog, "cmbIndexColumn", "Qty")
+                        Gui.Click(dialog, "btnOK")
+                    End Sub)
                 Dim xml As String = Gui.Saved(form)
                 Assert.Contains("<Unique><Action><Merge><Concatenate><Column Name=""Qty"" /><SourceColumn Name=""Qty"" />", xml)
+                Assert.Contains("<Unique><Column Name=""Id"" /><Column Name=""Qty"" Index=""Hash"" /></Unique>", xml)
             End Using
         End Sub)
     End Sub
