@@ -151,7 +151,7 @@ Public Class TableColumn
     ''' </summary>
     Public Function CompareTo(ByVal obj As Object) As Integer Implements System.IComparable.CompareTo
         Dim column As TableColumn = TryCast(obj, TableColumn)
-        If DirectCast(column, TableColumn) Is Nothing Then
+        If column Is Nothing Then
             Throw New ArgumentException("CompareTo function in the TableColumn class only accepts objects of same type.", "obj")
         Else
             If Me.Index > column.Index Then
@@ -169,7 +169,7 @@ Public Class TableColumn
     ''' </summary>
     Public Overrides Function Equals(ByVal obj As Object) As Boolean
         Dim col As TableColumn = TryCast(obj, TableColumn)
-        If DirectCast(col, TableColumn) Is Nothing Then
+        If col Is Nothing Then
             Return False
         End If
         Return Me = col
