@@ -154,7 +154,7 @@ Public Class AttributeDateTimePicker
         End Get
     End Property
 
-    Public Sub AddToForm(ByVal owner As Panel, ByVal comobEnabled As Boolean) Implements IAttributeControl.AddToForm
+    Public Sub AddToForm(ByVal owner As Panel, ByVal comboEnabled As Boolean) Implements IAttributeControl.AddToForm
         _operator_combo = New ComboBox
         _operator_combo.DropDownStyle = ComboBoxStyle.DropDownList
         With _operator_combo
@@ -169,7 +169,7 @@ Public Class AttributeDateTimePicker
             .Items.Add("IS NOT NULL")
         End With
         _operator_combo.Width = 70
-        _operator_combo.Enabled = comobEnabled
+        _operator_combo.Enabled = comboEnabled
         ' Same layout as the other attribute controls: 80 px left, 70 px wide.
         _operator_combo.Location = New Point(Me.Location.X - 80, Me.Location.Y)
         owner.Controls.Add(_operator_combo)

@@ -37,7 +37,7 @@ Public Class AttributeTextBox
     End Property
 
 
-    Public Sub AddToForm(ByVal owner As Panel, ByVal comobEnabled As Boolean) Implements IAttributeControl.AddToForm
+    Public Sub AddToForm(ByVal owner As Panel, ByVal comboEnabled As Boolean) Implements IAttributeControl.AddToForm
         _operator_combo = New ComboBox
         _operator_combo.DropDownStyle = ComboBoxStyle.DropDownList
         With _operator_combo
@@ -54,7 +54,7 @@ Public Class AttributeTextBox
             .Items.Add("IS NOT NULL")
         End With
         _operator_combo.Width = 70
-        _operator_combo.Enabled = comobEnabled
+        _operator_combo.Enabled = comboEnabled
         ' Placed 80 px left of this control: 70 px width plus a 10 px gap. Position this control
         ' before calling AddToForm.
         _operator_combo.Location = New Point(Me.Location.X - 80, Me.Location.Y)
