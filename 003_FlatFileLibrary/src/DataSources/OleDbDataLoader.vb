@@ -28,28 +28,27 @@ Namespace DataSources
 
             Me.OleDbSource.Connection.Open()
             Try
+                ' Column and table names are pasted in as written, so names needing brackets or quotes
+                ' must already carry them in the schema.
+                Dim _sqlLine As String = BuildSelectStatement()
+                rowNr = 0
+                command = New OleDbCommand(_sqlLine, Me.OleDbSource.Connection.InnerConnection)
+                _reader = command.ExecuteReader()
 
-            ' Column and table names are pasted in as written, so names needing brackets or quotes
-            ' must already carry them in the schema.
-            Dim _sqlLine As String = BuildSelectStatement()
-            rowNr = 0
-            command = New OleDbCommand(_sqlLine, Me.OleDbSource.Connection.InnerConnection)
-            _reader = command.ExecuteReader()
+                While _reader.Read()
 
-            While _reader.Read()
+                    Me.OleDbSource.AddRecord(_reader)
 
-                Me.OleDbSource.AddRecord(_reader)
-
-                rowNr += 1
-                ' A MaxRows of 0 or less means no limit. The check runs after the add, so MaxRows
-                ' = 100 loads exactly 100 rows.
-                If (Me.MaxRows > 0) AndAlso rowNr >= Me.MaxRows Then
-                    Exit While
-                End If
-                Me.Interrupted()
+                    rowNr += 1
+                    ' A MaxRows of 0 or less means no limit. The check runs after the add, so MaxRows
+                    ' = 100 loads exactly 100 rows.
+                    If (Me.MaxRows > 0) AndAlso rowNr >= Me.MaxRows Then
+                        Exit While
+                    End If
+                    Me.Interrupted()
 
 
-            End While
+                End While
 
             Finally
                 If _reader IsNot Nothing Then _reader.Close()
