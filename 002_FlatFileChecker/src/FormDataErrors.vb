@@ -85,17 +85,17 @@ Public Class FormDataErrors
                     End If
                     ' Kept hidden so CellEndEdit can tell whether the user changed the value.
                     .Cells(6).Value = myerror.Value
-                    ' Records already marked for deletion stay locked after the grid is rebuilt.
-                    If Me._corrections IsNot Nothing AndAlso Me._corrections.IsDeletedRow(curFile, myerror.Row) Then
-                        .ReadOnly = True
-                        .DefaultCellStyle.BackColor = Color.LightGray
-                    End If
                     'save for linking
                     DataErrors.Add(myerror)
                 End With
                 'increase error identification number
                 i += 1
             Next
+        Next
+
+        ' Records already marked for deletion stay locked after the grid is rebuilt.
+        For Each correction As IValueCorrection In Me._corrections
+            If correction.CorrectionType = EnumCorrectionType.Delete Then LockRows(correction.DataSource, correction.Row, True)
         Next
 
         Me.grdErrors.Refresh()

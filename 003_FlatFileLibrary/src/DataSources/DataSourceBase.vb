@@ -708,13 +708,12 @@ Public MustInherit Class DataSource
             Return Nothing
         End Get
         Set(ByVal value As DataColumn)
-            If _columns_load IsNot Nothing Then
-                For i As Integer = 0 To _columns_load.Count - 1
-                    If UCase(_columns_load(i).Name) = UCase(name) Then
-                        _columns_load(i) = value
-                    End If
-                Next
-            End If
+            ' Like the getter, this needs the list to exist already.
+            For i As Integer = 0 To _columns_load.Count - 1
+                If UCase(_columns_load(i).Name) = UCase(name) Then
+                    _columns_load(i) = value
+                End If
+            Next
         End Set
     End Property
 
