@@ -105,10 +105,10 @@ namespace FlaFi
                             break;
                     }
                 }
-
-                // Check schema path
-                if (string.IsNullOrEmpty(schema_path)) { schema_path = GetSchemaPath(); }
             }
+
+            // Check schema path
+            if (string.IsNullOrEmpty(schema_path)) { schema_path = GetSchemaPath(); }
 
             // Notify about wrong schema path
             if (string.IsNullOrEmpty(schema_path))
@@ -224,12 +224,14 @@ namespace FlaFi
                     {
                         SetErrorLevel(ErrorLevel.SchemaError);
                         NotifyUser( "Validation Start Failed.");
+                        _validation_complete = true;
                     }
                 }
                 catch (Exception)
                 {
                     SetErrorLevel(ErrorLevel.SchemaError);
                     NotifyUser( "Validation Failed.");
+                    _validation_complete = true;
                 }
 
                 // tempraly hold driving application while the checks complete
@@ -245,9 +247,8 @@ namespace FlaFi
 
                 screen_update_timer.Enabled = true;
 
-                // Spins until files_Validated or a failing file handler sets _validation_complete;
-                // if RunChecks threw or returned null and no Validated event follows, this loop
-                // never ends.
+                // Spins until files_Validated, a failing file handler or a failed start sets
+                // _validation_complete.
                 do
                 {
                 } while (!_validation_complete);

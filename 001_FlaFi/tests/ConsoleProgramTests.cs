@@ -48,6 +48,7 @@ namespace FlaFi.Tests
         {
             var run = new ConsoleRun("orders.xml", Schema, "orders.csv", "Id,Qty\n1,2\n2,0\n");
             Assert.Equal(1, run.Run("-silent").ExitCode);
+            Assert.Equal(1, run.Run("").ExitCode);
             var two = new ConsoleRun("a.xml", Schema, "b.xml", Schema, "orders.csv", "Id,Qty\n1,2\n");
             Assert.Equal(3, two.Run("-silent").ExitCode);
         }
