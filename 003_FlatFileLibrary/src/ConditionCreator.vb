@@ -16,8 +16,8 @@ Public Class ConditionCreator
 				c = New StringCondition(benchmark, condition)
 			Case EnumBenchmarkType.DateType, EnumBenchmarkType.DateArray
 				' The date format passed in is the one whose pattern matched the benchmark
-				' text.
-				c = New DateCondition(benchmark, ConditionDateFormat.DateFormats(FlatFileLibrary.Condition.IsDateFormat(benchmark)), condition)
+				' text, or the first date of a list.
+				c = New DateCondition(benchmark, ConditionDateFormat.DateFormats(FlatFileLibrary.Condition.IsDateFormat(Split(benchmark, My.Settings.ConditionArrayDelimiter)(0))), condition)
 			Case EnumBenchmarkType.Numeric
 				c = New NumericCondition(CType(benchmark, Decimal))
 			Case EnumBenchmarkType.NumericArray

@@ -27,11 +27,12 @@ Public Class RuleTests
             "<Column Name=""I""><Value Column=""I"" Condition=""IS NOT NULL"" Value=""""/></Column>" &
             "<Column Name=""J"" Format=""yyyy-MM-dd""><Value Column=""J"" Condition=""&lt;"" Value=""2000-01-01""/></Column>" &
             "<Column Name=""K""><Length Column=""K"" Condition=""&lt;="" Value=""3""/></Column>" &
-            "<Column Name=""M""><Value Column=""M"" Condition=""&gt;"" Value=""01\02\2000""/></Column>"
-        Dim data As String = "A,B,C,D,E,F,G,H,I,J,K,M" & vbLf &
-            "1,2,10,x,Nan,a@x.com,30,,v,1999-12-31,abc,02\02\2000" & vbLf &
-            "2,1,9,z,Bob,bad,70,h,,2000-01-02,abcd,31\01\2000" & vbLf
-        Assert.Equal({"T.A=2", "T.B=1", "T.C=9", "T.D=z", "T.E=Bob", "T.F=bad", "T.G=70", "T.H=h", "T.I=", "T.J=2000-01-02", "T.K=abcd", "T.M=31\01\2000"},
+            "<Column Name=""M""><Value Column=""M"" Condition=""&gt;"" Value=""01\02\2000""/></Column>" &
+            "<Column Name=""N""><Value Column=""N"" Condition=""IN"" Value=""01/02/2000,05/06/2000""/></Column>"
+        Dim data As String = "A,B,C,D,E,F,G,H,I,J,K,M,N" & vbLf &
+            "1,2,10,x,Nan,a@x.com,30,,v,1999-12-31,abc,02\02\2000,05/06/2000" & vbLf &
+            "2,1,9,z,Bob,bad,70,h,,2000-01-02,abcd,31\01\2000,03/04/2000" & vbLf
+        Assert.Equal({"T.A=2", "T.B=1", "T.C=9", "T.D=z", "T.E=Bob", "T.F=bad", "T.G=70", "T.H=h", "T.I=", "T.J=2000-01-02", "T.K=abcd", "T.M=31\01\2000", "T.N=03/04/2000"},
                      Check(columns, data).OrderBy(Function(s) s))
     End Sub
 
