@@ -80,7 +80,8 @@ Public Class FieldsCompareChecker
         End Try
         Condition = ConditionCreator.Create(OperatorString)
 
-        Dim nulls As String = ruleXml.GetAttribute("NullsEqual", "")
+        ' Read from a fresh navigator, since ruleXml may have moved onto a child Column.
+        Dim nulls As String = definition.CreateNavigator.GetAttribute("NullsEqual", "")
         ' Only the exact text "True" enables null equality; anything else, including no
         ' attribute, leaves it off.
         TwoNullsAreEqual = (nulls = "True")

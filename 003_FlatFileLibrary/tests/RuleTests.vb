@@ -44,10 +44,11 @@ Public Class RuleTests
             "<Column Name=""Note""><Empty/></Column>" &
             "<Column Name=""Low""><Compare Column=""High"" Condition=""&lt;""/></Column><Column Name=""High""/>" &
             "<Column Name=""Part""><Unique><Column Name=""Part""/><Column Name=""Site""/></Unique></Column><Column Name=""Site""/>" &
-            "<Column Name=""Payer""><Compare Column=""Buyer"" Condition=""=""/></Column><Column Name=""Buyer""/>"
-        Dim data As String = "Id,Name,Note,Low,High,Part,Site,Payer,Buyer" & vbLf &
-            "1,Ann,n,1,2,p,s1,""Doe, J"",""Doe, J""" & vbLf & "2,,n,5,3,p,s2,Roe,""Doe, J""" & vbLf & "2,Cy,,2,9,p,s1,Cy,Cy" & vbLf
-        Assert.Equal({"T.Id=2", "T.Low=5", "T.Name=", "T.Note=", "T.Part=p", "T.Payer=Roe"}, Check(columns, data).OrderBy(Function(s) s))
+            "<Column Name=""Payer""><Compare Column=""Buyer"" Condition=""=""/></Column><Column Name=""Buyer""/>" &
+            "<Column Name=""Mine""><Compare Condition=""="" NullsEqual=""True""><Column Name=""Mine""/><Column Name=""Theirs""/></Compare></Column><Column Name=""Theirs""/>"
+        Dim data As String = "Id,Name,Note,Low,High,Part,Site,Payer,Buyer,Mine,Theirs" & vbLf &
+            "1,Ann,n,1,2,p,s1,""Doe, J"",""Doe, J"",," & vbLf & "2,,n,5,3,p,s2,Roe,""Doe, J"",b,c" & vbLf & "2,Cy,,2,9,p,s1,Cy,Cy,a,a" & vbLf
+        Assert.Equal({"T.Id=2", "T.Low=5", "T.Mine=b", "T.Name=", "T.Note=", "T.Part=p", "T.Payer=Roe"}, Check(columns, data).OrderBy(Function(s) s))
     End Sub
 
     <Fact>
