@@ -107,6 +107,10 @@ Public Class RuleTests
             "bad.xml", SchemaRun.Xml("<File Alias=""O"" Name=""o.csv"" HasHeader=""True"" Delimiter="",""><Columns><Column Name=""Cust""/></Columns></File>" & link.Replace("ForeignKey=""Cust""", "ForeignKey=""Custt""")))
         Assert.Equal({"O.Qty=", "O.Qty="}, run.Run().Errors)
         Assert.Equal({1, 4}, run.Schema.DataSources.First().Errors.Select(Function(e) e.Row))
+        ' An edited rule keeps its Where, read through the link as before.
+        Dim qty As DataSources.DataColumn = run.Load().Schema.DataSources.First().Column("Qty")
+        qty.ReplaceDataRule(qty.Checks.First(), New RequiredChecker(qty.Checks.First().Parent, qty))
+        Assert.Equal({1, 4}, run.Run().Schema.DataSources.First().Errors.Select(Function(e) e.Row))
         Assert.Throws(Of Xml.XmlException)(Sub() run.Load("bad.xml"))
     End Sub
 

@@ -222,8 +222,9 @@ Public Class DataColumn
 
         If Not rule.Where Is Nothing Then
 
-            ' Where is rebuilt from its XML so the new rule does not share the old instance.
-            newRule.Where = CType(DataRuleCreator.Create(CType(rule.Where, ChecksCollection).GetNode(), rule.Parent, rule.Column), AndChecksCollection)
+            ' Where is rebuilt from its XML so the new rule does not share the old instance. As
+            ' when a rule is read, the new rule is its parent and its rules are in a Where.
+            newRule.Where = CType(ChecksCollection.CreateRuleCollection(CType(rule.Where, ChecksCollection).GetNode(), newRule, rule.Column, True), AndChecksCollection)
 
         End If
 
