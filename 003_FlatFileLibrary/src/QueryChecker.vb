@@ -22,6 +22,7 @@ Public MustInherit Class QueryChecker
         ' The template query is found by template name, then by query name, in the schema of the
         ' column's table.
         _query_template = column.Table.Schema.Templates.Template(templateName).RuleTemplate(queryName)
+        _table = _query_template.Table
     End Sub
     Protected Sub New(ByVal connection As Connection, ByVal parent As IDataRule, ByVal column As DataSources.DataColumn)
         MyBase.New(column, parent)
