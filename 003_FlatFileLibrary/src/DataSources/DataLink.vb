@@ -499,15 +499,15 @@ Namespace DataSources
         End Property
 
         ''' <summary>
-        ''' Passes only when the entry holds a match and a stored data row above 0. row is a
-        ''' position in the index and throws when it is beyond it.
+        ''' Passes only when the entry holds a match for its data row. row is a position in the
+        ''' index and throws when it is beyond it.
         ''' </summary>
         Public Function Evaluate(ByVal row As Integer) As Boolean Implements IDataRule.Evaluate
 
             Dim row_info As List(Of Integer) = _index(row)
             If row_info IsNot Nothing Then
                 If row_info.Count = 2 Then
-                    If row_info(0) > 0 Then
+                    If row_info(0) >= 0 Then
                         Return True
                     Else
                         Return False
@@ -526,7 +526,7 @@ Namespace DataSources
         ''' </summary>
         Public Sub RunChecks(ByVal wait As Threading.AutoResetEvent) Implements IDataRule.RunChecks
 
-            If _index.Count = 0 Then
+            If _index Is Nothing OrElse _index.Count = 0 Then
                 Me.PopulateIndex()
             End If
 
@@ -537,7 +537,7 @@ Namespace DataSources
                 row_action = Nothing
                 If Not Evaluate(row) Then
                     num_of_errors += 1
-                    Column.Table.AddError(Column, row, row_action, Column(row), Me)
+                    Column.Table.AddError(Column, row + 1, row_action, Column(row), Me)
                     row_action = _action
                 End If
                 Column.DataSource.AddAction(row_action, row)
