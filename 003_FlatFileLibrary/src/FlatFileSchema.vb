@@ -298,24 +298,26 @@ Public Class FlatFileSchema
     End Sub
 
     Public Function DefinitionIsValid(ByVal xmlFile As String) As Boolean
-        Dim reader As New Xml.XmlTextReader(xmlFile)
-        reader.XmlResolver = Nothing
-        Dim readerSettings As New Xml.XmlReaderSettings()
-        With readerSettings
-            .ValidationType = Xml.ValidationType.Schema
-            .ValidationFlags = Xml.Schema.XmlSchemaValidationFlags.ReportValidationWarnings Or _
-            Xml.Schema.XmlSchemaValidationFlags.AllowXmlAttributes
-            AddHandler .ValidationEventHandler, AddressOf ValidationCallBack
-        End With
-        readerSettings.ValidationType = Xml.ValidationType.Schema
-        Dim myXmlReader As Xml.XmlReader = Xml.XmlReader.Create(reader, readerSettings)
-        ' Reading the whole document drives the validation. Errors arrive through
-        ' ValidationCallBack during these reads.
-        While (myXmlReader.Read())
+        m_success = True
+        Using reader As New Xml.XmlTextReader(xmlFile)
+            reader.XmlResolver = Nothing
+            Dim readerSettings As New Xml.XmlReaderSettings()
+            With readerSettings
+                .ValidationType = Xml.ValidationType.Schema
+                .ValidationFlags = Xml.Schema.XmlSchemaValidationFlags.ReportValidationWarnings Or _
+                Xml.Schema.XmlSchemaValidationFlags.AllowXmlAttributes
+                AddHandler .ValidationEventHandler, AddressOf ValidationCallBack
+            End With
+            readerSettings.ValidationType = Xml.ValidationType.Schema
+            Using myXmlReader As Xml.XmlReader = Xml.XmlReader.Create(reader, readerSettings)
+                ' Reading the whole document drives the validation. Errors arrive through
+                ' ValidationCallBack during these reads.
+                While (myXmlReader.Read())
 
-        End While
-        ' m_success starts True when the schema is created and is set to False by
-        ' ValidationCallBack.
+                End While
+            End Using
+        End Using
+        ' m_success is set True at the start of each check and False by ValidationCallBack.
         Return m_success
     End Function
 
