@@ -310,7 +310,7 @@ L0:
     End Sub
 
     Private Sub _schema_SourceValidating(ByVal sender As Object, ByVal e As System.EventArgs) Handles _schema.FileValidating
-        If Me.InvokeRequired Then Me.Invoke(New EventHandler(AddressOf _schema_SourceValidating), New Object() {sender, e})
+        If Me.InvokeRequired Then Me.Invoke(New EventHandler(AddressOf _schema_SourceValidating), New Object() {sender, e}) : Exit Sub
         Me._current_check_index = 0
         Dim source As DataSource = CType(sender, DataSource)
         LblFileInProcess.Text = "Validating " & source.AliasName
@@ -762,11 +762,13 @@ READ_RESULT:
                 TurnOnFileWatcher(filename)
             Catch ex As Exception
                 ShowErrorMessage(ex)
+                Return
             Finally
             End Try
         Else
             If MsgBox("Are you sure you don't want to save the file", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then Exit Sub
             SaveAs()
+            Return
         End If
         SchemaChanged(False)
         Me.Text = _schema.Name
@@ -867,9 +869,9 @@ READ_RESULT:
     End Sub
 
     ''' <summary>
-    ''' Returns False only when the user cancels. With no unsaved changes it returns True at once
-    ''' without prompting and leaves _schema as it is. After Yes or No it stops the watcher and
-    ''' clears the schema.
+    ''' Returns False when the user cancels or the save asked for does not happen. With no unsaved
+    ''' changes it returns True at once without prompting and leaves _schema as it is. Otherwise
+    ''' it stops the watcher and clears the schema.
     ''' </summary>
     Private Function CloseSchema() As Boolean
         If _schema Is Nothing Then Return True
@@ -883,6 +885,8 @@ READ_RESULT:
         Select Case response
             Case MsgBoxResult.Yes
                 Save()
+                ' A save that failed or was given up leaves the changes unsaved and the schema open.
+                If btnSave.Enabled Then Return False
                 PopulateControls()
             Case MsgBoxResult.No            'User wants to just close the item
             Case Else                       'User wants to neither save and get rid of new schema 
