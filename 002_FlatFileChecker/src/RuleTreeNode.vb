@@ -153,12 +153,10 @@ Public Class RuleTreeNode
                 Return "Rules for " & CType(Check.Column, TableColumn).FullName
             End If
             Select Case _check.Type
-                Case DataRuleType.OrContainer
+                Case DataRuleType.OrContainer, DataRuleType.NotContainer, DataRuleType.AndContainer
                     If _isWhere Then
                         Return "Where"
                     End If
-                    Return _check.RuleName
-                Case DataRuleType.NotContainer, DataRuleType.AndContainer
                     Return _check.RuleName
                 Case Else
                     Return _check.DataRuleMessage

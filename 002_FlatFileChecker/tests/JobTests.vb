@@ -354,11 +354,18 @@ Public Class JobTests
                 Gui.Click(rules, "menuContainerAddUnique")
                 Gui.SelectRule(rules)
                 Gui.Click(rules, "ORToolStripMenuItem")
+                ' A rule added to a group with a Where goes before the Where.
+                Dim group As Integer = CType(Gui.Member(rules, "treeChecks"), TreeView).Nodes(0).Nodes.Count - 1
+                Gui.SelectRule(rules, group)
+                Gui.Click(rules, "menuContainerAddWhere")
+                Gui.SelectRule(rules, group)
+                Gui.Click(rules, "menuContainerAddRequired")
+                Assert.Equal({"Value is required", "Where"}, CType(Gui.Member(rules, "treeChecks"), TreeView).Nodes(0).Nodes(group).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
                 Gui.SelectRule(rules, 0)
                 Gui.Click(rules, "DeleteToolStripMenuItem")
                 Assert.True(Gui.SaveEnabled(form))
                 Dim xml As String = Gui.Saved(form)
-                Assert.Contains("<Column Name=""Qty""><Value Condition=""&lt;"" Value=""100"" /><Or /><Unique /></Column>", xml)
+                Assert.Contains("<Column Name=""Qty""><Value Condition=""&lt;"" Value=""100"" /><Or><Required /></Or><Unique /></Column>", xml)
             End Using
         End Sub)
     End Sub
