@@ -61,10 +61,11 @@ Public Class ThesaurusesForm
     Handles btnOK.Click
         If Me.AllValuesProvided Then
             Try
-                ' Me.Synonyms is rebuilt from the grid rather than from the schema, so clearing
-                ' the schema first does not lose the rows to be copied.
+                ' The grid's rows are read before the schema's list is cleared, so a row that
+                ' cannot be read leaves the schema's synonyms as they were.
+                Dim synonyms As FlatFileLibrary.ThesaurusCollection = Me.Synonyms
                 _schema.Synonyms.Clear()
-                For Each synonym As FlatFileLibrary.Thesaurus In Me.Synonyms
+                For Each synonym As FlatFileLibrary.Thesaurus In synonyms
                     _schema.Synonyms.Add(synonym)
                 Next
             Catch ex As Exception

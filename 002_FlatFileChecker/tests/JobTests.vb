@@ -285,6 +285,13 @@ Public Class JobTests
                         Grid(dialog, "colors", "colors.txt", ",")
                         Gui.Click(dialog, "btnOK")
                     End Sub)
+                ' A row whose delimiter was emptied is refused, and the schema keeps its synonyms.
+                Gui.WithDialog(Of FlatFileChecker.ThesaurusesForm)(Sub() Gui.Click(form, "menySynonyms"),
+                    Sub(dialog)
+                        CType(Gui.Member(dialog, "grdVariables"), DataGridView).Rows.Add("sizes", "sizes.txt", DBNull.Value)
+                        Gui.Click(dialog, "btnOK")
+                        Gui.Click(dialog, "btnCancel")
+                    End Sub)
                 Assert.True(Gui.SaveEnabled(form))
                 Dim xml As String = Gui.Saved(form)
                 Assert.Contains("<Link PrimaryKey=""Sku"" ForeignKey=""Id"" Lookup=""Items"" DataFile=""Orders"" CaseSensitive=""False""><Enforce /></Link>", xml)
