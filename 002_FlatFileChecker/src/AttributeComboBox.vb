@@ -115,8 +115,8 @@ Public Class AttributeComboBox
 
     Public Property ConditionText() As String Implements IAttributeControl.ConditionText
         Get
-            ' Requires AddToForm to have run and an operator to be selected.
-            Dim txt As String = _operator_combo.SelectedItem.ToString
+            ' Empty until AddToForm has run and an operator is picked.
+            Dim txt As String = If(_operator_combo Is Nothing, "", _operator_combo.Text)
             Return txt
         End Get
         Set(ByVal value As String)
