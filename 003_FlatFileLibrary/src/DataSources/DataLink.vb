@@ -507,7 +507,7 @@ Namespace DataSources
             Dim row_info As List(Of Integer) = _index(row)
             If row_info IsNot Nothing Then
                 If row_info.Count = 2 Then
-                    If row_info(0) >= 0 Then
+                    If row_info(0) = row Then
                         Return True
                     Else
                         Return False
