@@ -475,11 +475,13 @@ READ_RESULT:
         Dim ofDefinitions As New OpenFileDialog
         ofDefinitions.Filter = "Flat File Schema(XML)|*.xml"
         ' The dialog result is overwritten by FileName. On cancel FileName stays empty, so nothing
-        ' is opened.
+        ' is opened, and a schema closed before the dialog is replaced by a new one, as Close does.
         Dim response As String = ofDefinitions.ShowDialog(Me).ToString
         response = ofDefinitions.FileName
         If Not String.IsNullOrEmpty(response) Then
             OpenDefinition(response)
+        ElseIf _schema Is Nothing Then
+            CreateNewSchema()
         End If
         stChecksProgressBar.Value = 0
     End Sub
@@ -506,6 +508,9 @@ READ_RESULT:
         Catch ex As Exception
             ShowErrorMessage(ex)
             Return
+        Finally
+            ' A schema closed above and not replaced gives way to a new one, as Close does.
+            If _schema Is Nothing Then CreateNewSchema()
         End Try
 
         Me.Text = _schema.Name
