@@ -548,11 +548,11 @@ Public Class PreviewDataForm
 
     Private Sub btnApplyCorrections_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnApplyCorrections.Click
 
-        'reload data before apply so we ensure all records are updated
-        LoadData(-1)
         Try
-            ' On failure the corrections are kept and the button stays enabled, so the user can
-            ' try again.
+            'reload data before apply so we ensure all records are updated
+            LoadData(-1)
+            ' On failure, of the reload or of the apply, the corrections are kept and the button
+            ' stays enabled, so the user can try again.
             _corrections.Apply()
         Catch ex As Exception
             ShowError("Failed to apply changes due to the following error: " & ex.Message)

@@ -324,6 +324,11 @@ Public Class JobTests
                             Next
                             Gui.Click(dialog, If(rows.Length = 2, "menuGridViewClickDelete", "menuGridViewClickUnDelete"))
                         Next
+                        ' A source that cannot be read is reported, and the corrections wait for it.
+                        File.Move(Path.Combine(folder, "orders.csv"), Path.Combine(folder, "away.csv"))
+                        Gui.Click(dialog, "btnApplyCorrections")
+                        Assert.Contains("Failed to apply changes", CType(Gui.Member(dialog, "txtErrorMessage"), Control).Text)
+                        File.Move(Path.Combine(folder, "away.csv"), Path.Combine(folder, "orders.csv"))
                         Gui.Click(dialog, "btnApplyCorrections")
                         ' The Id column is deleted from its header's menu.
                         Dim id As Integer = grid.Columns.Cast(Of DataGridViewColumn).First(Function(c) c.HeaderText = "Id").Index
