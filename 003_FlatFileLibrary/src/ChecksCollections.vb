@@ -174,7 +174,7 @@ Public MustInherit Class ChecksCollection
         ' here reaches no child yet, because the list is still empty.
         col.Column = column
         col.InWhere = inWhere
-        If reader.MoveToFirstChild Then
+        If reader.MoveToChild(XPathNodeType.Element) Then
             Do
                 ' Where and Action children are skipped here. Every other child element becomes a
                 ' rule with the same column and inWhere flag.
@@ -183,7 +183,7 @@ Public MustInherit Class ChecksCollection
                 Else
                     col.Add(DataRuleCreator.Create(reader, col, column, inWhere))
                 End If
-            Loop While reader.MoveToNext
+            Loop While reader.MoveToNext(XPathNodeType.Element)
         End If
         Return col
     End Function

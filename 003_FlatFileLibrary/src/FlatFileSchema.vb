@@ -505,9 +505,8 @@ Public Class FlatFileSchema
         End If
         Dim nodeIterator As Xml.XmlNode
         Dim DataSource As DataSource
-        ' Every child node, including XML comments whose LocalName is "#comment", must match
-        ' one of these cases. Any other node aborts the load and leaves the sources and links
-        ' read so far in the schema.
+        ' Every child node must match one of these cases, and XML comments are passed over. Any
+        ' other node aborts the load and leaves the sources and links read so far in the schema.
         For Each nodeIterator In fileSetNode
 
             Select Case nodeIterator.LocalName
@@ -541,6 +540,7 @@ Public Class FlatFileSchema
 
                 Case "RecordSavers"
                     _record_savers = New RecordSaverCollection(nodeIterator, Me)
+                Case "#comment"
                 Case Else
                     Throw New Xml.XmlException("<" & nodeIterator.LocalName & " ...> node is not recognised at this position.")
             End Select

@@ -66,11 +66,12 @@ Public Class RuleTests
     Public Sub GroupsWhereClausesAndCalculatedColumns()
         Dim columns As String =
             "<Column Name=""Cust""/>" &
-            "<Column Name=""Qty""><Or><Value Column=""Qty"" Condition=""&gt;"" Value=""10""/><Value Column=""Qty"" Condition=""="" Value=""0""/></Or></Column>" &
+            "<Column Name=""Qty""><!-- big or none --><Or><!-- big --><Value Column=""Qty"" Condition=""&gt;"" Value=""10""/><Value Column=""Qty"" Condition=""="" Value=""0""/></Or></Column>" &
             "<Column Name=""Price""><Value Column=""Price"" Condition=""&gt;"" Value=""5""><Where><Value Column=""Cust"" Condition=""="" Value=""X""/></Where></Value>" &
             "<Not><Value Column=""Price"" Condition=""="" Value=""99""/></Not>" &
             "<And><Value Column=""Price"" Condition=""&gt;"" Value=""0""/><Value Column=""Price"" Condition=""&lt;"" Value=""200""/></And></Column>"
-        Dim expressions As String = "<Expressions><Expression Name=""Total"" VB=""CDbl(Field(&quot;Qty&quot;)) * CDbl(Field(&quot;Price&quot;))"">" &
+        ' XML comments, here and in the fields above, are passed over.
+        Dim expressions As String = "<!-- calculated --><Expressions><Expression Name=""Total"" VB=""CDbl(Field(&quot;Qty&quot;)) * CDbl(Field(&quot;Price&quot;))"">" &
             "<Value Column=""Total"" Condition=""&lt;"" Value=""1000""/></Expression></Expressions>"
         Dim data As String = "Cust,Qty,Price" & vbLf & "X,20,10" & vbLf & "Y,5,99" & vbLf & "X,30,1" & vbLf & "Y,0,300" & vbLf & "Y,11,95" & vbLf
         Assert.Equal({"T.Price=1", "T.Price=300", "T.Price=99", "T.Qty=5", "T.Total=1045"}, Check(columns, data, expressions).OrderBy(Function(s) s))
@@ -90,7 +91,7 @@ Public Class RuleTests
     Public Sub LinkWithEnforceMarksMissingForeignKeys()
         Dim run As New SchemaRun("schema.xml", SchemaRun.Xml(
             "<File Alias=""O"" Name=""o.csv"" HasHeader=""True"" Delimiter="",""><Columns><Column Name=""Cust""/></Columns></File>" &
-            "<File Alias=""C"" Name=""c.csv"" HasHeader=""True"" Delimiter="","" Lookup=""True""><Columns><Column Name=""Code""/></Columns></File>" &
+            "<File Alias=""C"" Name=""c.csv"" HasHeader=""True"" Delimiter="","" Lookup=""True""><Columns><Column Name=""Code""/></Columns></File><!-- orders to customers -->" &
             "<Link DataFile=""O"" ForeignKey=""Cust"" Lookup=""C"" PrimaryKey=""Code""><Enforce/></Link>"),
             "o.csv", "Cust" & vbLf & "X" & vbLf & "Z" & vbLf & "Y" & vbLf, "c.csv", "Code" & vbLf & "X" & vbLf & "Y" & vbLf)
         Assert.Equal({"O.Cust=Z"}, run.Run().Errors)

@@ -96,9 +96,10 @@ Public Class DataColumn
 
         End If
 
-        ' Every child other than Comment is treated as a data rule. Comment keeps its text
-        ' content. An XML error is rethrown with the column's full name.
-        If navigator.MoveToFirstChild Then
+        ' Every child element other than Comment is treated as a data rule, and XML comments are
+        ' passed over. Comment keeps its text content. An XML error is rethrown with the column's
+        ' full name.
+        If navigator.MoveToChild(XPathNodeType.Element) Then
 
             Do
 
@@ -118,7 +119,7 @@ Public Class DataColumn
                 End Select
 
 
-            Loop Until Not navigator.MoveToNext
+            Loop Until Not navigator.MoveToNext(XPathNodeType.Element)
 
         End If
 

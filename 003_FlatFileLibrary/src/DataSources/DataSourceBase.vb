@@ -116,7 +116,7 @@ Public MustInherit Class DataSource
         Dim columns As XPathNodeIterator
         ' Child elements are read in document order. Any element other than Columns, Expressions
         ' or Comment rejects the whole definition.
-        If path.MoveToFirstChild Then
+        If path.MoveToChild(XPathNodeType.Element) Then
             Do
                 Select Case path.Name
                     Case "Columns"
@@ -144,7 +144,7 @@ Public MustInherit Class DataSource
                     Case Else
                         Throw New XmlException("Node '" & path.Name & "' is not acceptable in the File node.")
                 End Select
-            Loop While path.MoveToNext
+            Loop While path.MoveToNext(XPathNodeType.Element)
         End If
     End Sub
 #End Region
