@@ -465,6 +465,15 @@ Public Class FlatFileSchema
             Trace.WriteLineIf(GlobalErr.DefaultSwitch.TraceError, "Failed to load definition due to IO error. " & ioEx.Message, "Error")
             Throw
         End Try
+        ' What a definition read before added is dropped, so a reload does not mix the old
+        ' sources, links and collections with the new ones.
+        _sources.Clear()
+        _relational_links.Clear()
+        _external_connections = New ConnectionCollection(Me)
+        _query_templates = New TemplateCollection(Me)
+        _constants = New ReplacementVariableCollection(Me)
+        _synonyms = New ThesaurusCollection(Me)
+        _record_savers = Nothing
         ' The definition must contain an xml-stylesheet processing instruction at document
         ' level, or pi is Nothing and its value cannot be read.
         Dim pi As Xml.XmlProcessingInstruction = CType(fileSetDoc.SelectSingleNode("/processing-instruction(""xml-stylesheet"")"), Xml.XmlProcessingInstruction)

@@ -94,6 +94,8 @@ Public Class RuleTests
             "<File Alias=""C"" Name=""c.csv"" HasHeader=""True"" Delimiter="","" Lookup=""True""><Columns><Column Name=""Code""/></Columns></File><!-- orders to customers -->" &
             "<Link DataFile=""O"" ForeignKey=""Cust"" Lookup=""C"" PrimaryKey=""Code""><Enforce/></Link>"),
             "o.csv", "Cust" & vbLf & "X" & vbLf & "Z" & vbLf & "Y" & vbLf, "c.csv", "Code" & vbLf & "X" & vbLf & "Y" & vbLf)
+        ' A second load of the definition replaces the first.
+        run.Load().Schema.LoadDefinition(IO.Path.Combine(run.Folder, "schema.xml"))
         Assert.Equal({"O.Cust=Z"}, run.Run().Errors)
     End Sub
 
