@@ -700,14 +700,14 @@ Public Class JobTests
                 Assert.Equal(copy, Gui.Schema(form).SchemaPath)
                 ' No to saving a change and a cancelled Open dialog leave a new schema, as Close does.
                 Gui.SelectRule(Gui.SelectColumn(form, 0, 0))
-                Gui.Click(Gui.Member(form, "RulesTreeControl"), "menuContainerAddRequired")
+                Gui.Click(rules, "menuContainerAddRequired")
                 Gui.WithDialog(Of Form)(Sub() Gui.Answer("No", Sub() Gui.Click(form, "OpenDefinitionToolStripMenuItem")), Sub(dialog) dialog.CancelButton.PerformClick(), GetType(CommonDialog))
                 Assert.Equal("New Schema", Gui.Schema(form).Name)
                 Assert.Equal(0, Tree(form).Nodes.Count)
                 ' So do No and a file that fails to open.
                 Gui.Drop(form, copy)
                 Gui.SelectRule(Gui.SelectColumn(form, 0, 0))
-                Gui.Click(Gui.Member(form, "RulesTreeControl"), "menuContainerAddRequired")
+                Gui.Click(rules, "menuContainerAddRequired")
                 File.WriteAllText(Path.Combine(folder, "broken.xml"), "<ValidationSchema>")
                 Gui.Answer("No", Sub() Gui.Drop(form, Path.Combine(folder, "broken.xml")))
                 Assert.Equal("New Schema", Gui.Schema(form).Name)

@@ -91,22 +91,31 @@ Public Class FlatFileSchema
     Public Sub New()
         ConditionDateFormat.Initiate()
         _document = New Xml.XmlDocument()
-        _sources = New List(Of DataSource)
-        _relational_links = New List(Of DataLink)
-        _external_connections = New ConnectionCollection(Me)
-        _query_templates = New TemplateCollection(Me)
-        _constants = New ReplacementVariableCollection(Me)
-        _synonyms = New ThesaurusCollection(Me)
+        NewCollections()
         ' A new schema points its stylesheet at the online location until
         ' TransformationLocation is set.
         _xsl_transform_location = XsltLocation.Online
     End Sub
 
     Public Sub New(ByVal xmlFilePath As String)
-        ' MyClass.New runs this class's parameterless constructor first, so the collections
-        ' exist before LoadDefinition adds to them.
+        ' MyClass.New runs this class's parameterless constructor first, so the date formats,
+        ' the document and the stylesheet location are set before LoadDefinition reads the file.
         MyClass.New()
         LoadDefinition(xmlFilePath)
+    End Sub
+
+    ''' <summary>
+    ''' Gives the schema empty sources, links and collections: those of a new schema, and those
+    ''' a definition is read into.
+    ''' </summary>
+    Private Sub NewCollections()
+        _sources = New List(Of DataSource)
+        _relational_links = New List(Of DataLink)
+        _external_connections = New ConnectionCollection(Me)
+        _query_templates = New TemplateCollection(Me)
+        _constants = New ReplacementVariableCollection(Me)
+        _synonyms = New ThesaurusCollection(Me)
+        _record_savers = Nothing
     End Sub
 
 #Region "IFileSet"
@@ -467,13 +476,7 @@ Public Class FlatFileSchema
         End Try
         ' What a definition read before added is dropped, so a reload does not mix the old
         ' sources, links and collections with the new ones.
-        _sources.Clear()
-        _relational_links.Clear()
-        _external_connections = New ConnectionCollection(Me)
-        _query_templates = New TemplateCollection(Me)
-        _constants = New ReplacementVariableCollection(Me)
-        _synonyms = New ThesaurusCollection(Me)
-        _record_savers = Nothing
+        NewCollections()
         ' The definition must contain an xml-stylesheet processing instruction at document
         ' level, or pi is Nothing and its value cannot be read.
         Dim pi As Xml.XmlProcessingInstruction = CType(fileSetDoc.SelectSingleNode("/processing-instruction(""xml-stylesheet"")"), Xml.XmlProcessingInstruction)
